@@ -1,0 +1,365 @@
+Imports System.IO
+Imports System.Drawing.Printing
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Private components As System.ComponentModel.IContainer
+    Private tableBase As Point
+    Const SQSIZE As Integer = 2
+    Private _inifile As String
+    Private _irefile As String
+    Private _inifileout As String
+    Private _cmdSecJump As String
+    Private _cmdbackup As Boolean
+    Private _cmd1LineMode As Boolean
+    Private _cmdhelp As Boolean
+    Private _cmdSecOnly As Boolean
+    Private _cmdCPWB As Boolean
+    Private _SecEdit As Boolean
+    Private _irtfile As String
+    Private _irsfile As String
+
+    Private a As TextBox 'DEBUG TEXTBOX
+    Private b() As ComboBox 'ComboBOXES
+    Private c As Button 'Connection Button
+    Private d As Label 'LABEL
+    Private e As Color 'Form caption color
+    Private f As DateTimePicker 'one time copy use, date picker
+
+    Private g() As ComboBox 'RTEXT SIZES
+    Private h() As TextBox ' FONT SELECT
+    Private _fc() As TextBox ' FONT COLOR DISPLAY
+    Private _fccol() As Color
+    Private _fcDiag As ColorDialog
+    Public _gb() As Button ' DATE CHOOSERS
+    Public _etb() As TextBox
+    Public _rtb() As RichTextBox ' RICHTEXT
+    Private _i As CheckBox 'INFO LIGHT CHECKBOX    
+
+    Private x As Integer
+    Private y As Integer
+    Private TTDynamic As ToolTip
+    Dim _ButtInsRow As Button
+    Dim _ButtDel As Button
+    Dim _ButtCopy As Button
+    Dim _ButtRUp As Button
+    Dim _ButtRDown As Button
+    Dim _ButtSave As Button
+    Dim _ButtSaveAs As Button
+    Dim _ButtRefr As Button
+    Dim _ButtNoteP As Button
+    Dim helptext As RichTextBox
+    Dim picbox As PictureBox
+    Dim picboxinfo As RichTextBox
+    Dim groupboxdecor As GroupBox
+    Dim count As Integer
+    Dim _SchemaLineMatch As Integer
+
+    Dim Panel1 As Panel
+    Dim Panel2 As Panel
+
+    Dim _BlankIniLineHandler As String
+    Dim _NoEqualsIniAdjunct As String
+    Dim _SectionCol2 As String
+
+    Private _SchemaDefaultSetup
+    Private _SchemaDefault
+    Private _ColorStore As String
+    Private _FolderStore As String
+
+    ''' <summary>
+    ''' Each row is one .ini line split on "=": element 0 is the key or whole line, element 1 the
+    ''' value. Every row has at least two elements.
+    ''' </summary>
+    Public IniLines() As String 'Whole .ini file in memory
+    Public _ini()() As String 'Whole .ini in memory
+    Public _iniwidth As Integer 'no. cols in _ini .ini file in memory
+    Public _FinalIniLength As Integer
+
+    Public Lines() As String 'whole .ire file in memory
+    ''' <summary>
+    ''' Holds one row per kept .ire line, plus a final row parsed from _SchemaDefault that serves as
+    ''' the no-match fallback.
+    ''' </summary>
+    Public _schema()() As String
+    Public _irs As List(Of KeyValuePair(Of String, String))
+    Public irtFilename As String
+    Public _irtVars As Dictionary(Of String, String)
+    Public _secSchema As String
+
+
+    Public _ButtMakeIRE As Button
+
+    Public cellsize() As Size
+    Public buttsize() As Size
+    Private smallbutt As Size
+    Public selbuttonsize As Size
+    Public _DefFont As Font
+
+    Public Get_Ctrl_Ret As String 'for the getcontrol function
+
+
+    Public _CntSecJump As ComboBox
+    Public _CntKeyJump As ComboBox
+    Public _LastFindSecKey As Integer
+    Public _LastFindKey As Integer
+    ''' <summary>
+    ''' Keys carry the row index, for example "[Main] (12)", so the same section name twice does not
+    ''' collide.
+    ''' </summary>
+    Public _SecList As Dictionary(Of String, Integer)
+    Public _KeyList As Dictionary(Of String, Integer)
+
+
+    Public _ProgBar As ProgressBar
+
+    Dim _DarkColors As String
+    Dim _DarkColsArray() As String
+    Dim _DarkColorsList As List(Of String)
+
+    Dim _SelRow As Integer
+    Dim _SelCopyColor As Color
+    Dim _SelColor As Color
+    Dim _SelNone As Color
+    Dim _SelCopyList As List(Of Integer)
+
+    Dim _updatetext As Label
+
+    Dim _LastFolder As String
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    Public Sub Ini_to_Vars()
+        Dim QuestionRow As Boolean = False
+
+        IniLines = File.ReadAllLines(_inifile)
+
+        Form2.UpdateText.Text = "Loading file into memory..."
+        Form2.ProgBar.Minimum = 0
+        ' Maximum is the last index, so Value = i stays in range until the final line.
+        Form2.ProgBar.Maximum = IniLines.Length - 1
+        Form2.Refresh()
+
+        For i As Integer = 0 To IniLines.Length - 1
+            ' Only the named section is loaded. Row 0 is its header and later rows are numbered
+            ' from it. If the header is absent, _ini is left as it was.
+            If _cmdSecOnly = True Then 'Part of specific section load function
+                If IniLines(i) = "[" & _cmdSecJump & "]" Then
+                    ' Preserve with bound 0 cuts _ini down to a single row.
+                    ReDim Preserve _ini(0) 'INIT ROW 0
+                    _ini(0) = IniLines(i).Split(New [Char]() {"="c})
+                    ReDim Preserve _ini(0)(1)
+                    _ini(0)(1) = ""
+                    For j As Integer = 1 To (IniLines.Length - 1) - i
+                        ' The load stops at the next line starting with "[", so the bar is not
+                        ' filled to the end.
+                        If Strings.Left(IniLines(i + j), 1) = "[" Then 'Detects next section
+                            Exit Sub
+                        Else
+                            ReDim Preserve _ini(j)
+                            _ini(j) = IniLines(i + j).Split(New [Char]() {"="c})
+                            ' Lines without "=" are padded with an empty value, so later code can
+                            ' always read (1).
+                            If _ini(j).Length = 1 Then
+                                ReDim Preserve _ini(j)(1)
+                                _ini(j)(1) = ""
+                            End If
+
+                        End If
+                    Next j
+                End If
+            Else 'NON SPECIFIC SECTION LOAD FUNCTION
+
+                ReDim Preserve _ini(i)
+                _ini(i) = IniLines(i).Split(New [Char]() {"="c})
+
+                If _ini(i).Length = 1 Then
+                    ReDim Preserve _ini(i)(1)
+                    _ini(i)(1) = ""
+                End If
+
+            End If 'OF SECTION ONLY CHECK
+            Form2.ProgBar.Value = i
+
+        Next
+
+        FileClose()
+    End Sub
+    Public Sub Ire_to_Vars()
+
+        Lines = File.ReadAllLines(_irefile)
+
+        Form2.UpdateText.Text = "Loading IRE file into memory..."
+
+        Form2.ProgBar.Minimum = 0
+        Form2.ProgBar.Maximum = Lines.Length - 1
+        Form2.Refresh()
+
+        ReDim _schema(0)
+        Dim scont As Integer = 0
+
+        For i As Integer = 0 To Lines.Length - 1
+            ' Comment lines, section lines and blank lines are skipped, because Left of an empty
+            ' string is "". As a result, schema rows do not line up with file line numbers.
+            If Strings.Left(Lines(i), 1) <> ";" And Strings.Left(Lines(i), 1) <> "#" And Strings.Left(Lines(i), 1) <> "" And Strings.Left(Lines(i), 1) <> "[" Then
+                _schema(scont) = Lines(i).Split(New [Char]() {"|"c})
+
+                ' Fields 0 to 4 are needed by every element. A shorter line ends the program.
+                If _schema(scont).Length < 5 Then
+                    MsgBox("Error in your IRE file. Number of element properties is less than 5. Error on line: " & i & vbLf & "Line reads: " & vbLf & Lines(i) & vbLf & "Please ammend file then restart. Quitting.")
+                    End
+                End If
+                scont = scont + 1
+                ' The array always stays one slot longer than the rows filled, and the default
+                ' takes that slot.
+                ReDim Preserve _schema(scont)
+            End If
+            Form2.ProgBar.Value = i
+        Next
+        _schema(scont) = _SchemaDefault.Split("|"c)
+    End Sub
+
+    ''' <summary>
+    ''' This re-reads the .ire file from disk and rewrites one line. The stored line loses its last
+    ''' character and gets delim appended. When field 6 is empty, the line becomes delim alone.
+    ''' </summary>
+    Private Sub Ire_DLIST_update(ByVal schline As Integer, ByVal delim As String)
+        Dim dval As String = ""
+        If _schema(schline)(6) <> "" Then
+            dval = Lines(schline).Remove(Lines(schline).Length - 1, 1)
+        End If
+        dval = dval & delim
+        Dim tmpline() As String
+        tmpline = File.ReadAllLines(_irefile)
+        tmpline(schline) = dval
+        File.WriteAllLines(_irefile, tmpline)
+    End Sub
+
+
+    Private Sub Ini_Adjuasts()
+        Dim adjunct As String = "$"
+        ' Starts at 1, so row 0 is never adjusted.
+        For i As Integer = 1 To _ini.Length - 1
+            _SchemaLineMatch = _schema.Length - 1
+            ' There is no early exit, so the last matching schema line wins. If nothing matches,
+            ' the index is left at the default row.
+            For m As Integer = 0 To _schema.Length - 1
+                If _ini(i)(0) = _schema(m)(0) Then
+                    _SchemaLineMatch = m
+                End If
+            Next
+            If _SchemaLineMatch <> _schema.Length - 1 Then
+                If _schema(_SchemaLineMatch)(5) = "DLIST" Then 'ELEMENT SPECIFIC ADJUST
+                    Dim tmpst As String
+                    If _schema(_SchemaLineMatch).Length = 8 Then
+                        adjunct = "|"
+                    Else
+                        adjunct = _schema(_SchemaLineMatch)(6)
+                    End If
+                    ' With delimiter ",", the value "a,b" becomes ",a" newline "b". The leading
+                    ' delimiter records which delimiter was used.
+                    tmpst = _ini(i)(1).Replace(adjunct, vbNewLine)
+                    _ini(i)(1) = adjunct & tmpst
+                ElseIf _schema(_SchemaLineMatch)(5) = "RTEXT" Then 'ELEMENT SPECIFIC ADJUST
+                    Try
+                        adjunct = _schema(_SchemaLineMatch)(6)
+                        Dim tmpst As String = _ini(i)(1).Replace(adjunct, vbLf)
+                        _ini(i)(1) = tmpst
+                    Catch
+                        MsgBox("There's a problem with the IRE file concerning any RTEXT fields. Possibly delimiter absent. Continuing to app, but there may be problems. Check IRE line: " & i)
+                    End Try
+                End If
+            End If
+        Next
+    End Sub
+
+    Private Sub Create_Sec_List()
+        _LastFindSecKey = 1
+        _SecList.Clear()
+        Form2.UpdateText.Text = "Creating Section List..."
+        Form2.ProgBar.Minimum = 0
+        Form2.ProgBar.Maximum = _ini.Length - 1
+        Form2.Refresh()
+        For i As Integer = 0 To _ini.Length - 1
+            If Strings.Left(_ini(i)(0), 1) = "[" Then
+                _SecList.Add(_ini(i)(0) & " (" & i & ")", i)
+            End If
+            Form2.ProgBar.Value = i
+        Next
+    End Sub
+    Private Sub Create_Key_List()
+        _LastFindKey = 1
+        _KeyList.Clear()
+        Dim rowindex As Integer = 0
+        Dim m
+        Dim limit
+        Form2.UpdateText.Text = "Creating Key List...(" & _ini.Length - 1 & " rows)"
+        Form2.ProgBar.Minimum = 0
+        Form2.ProgBar.Maximum = _ini.Length - 1
+        Form2.Refresh()
+        ' Cells are tagged "Cell,limit,row,width". Only column 0 cells (limit 0) that are not
+        ' comments are listed.
+        For Each ctrl As Object In Panel1.Controls
+            m = Split(ctrl.Tag, ",")
+            If m(0) = "Cell" And ctrl.text <> "" Then
+                limit = Integer.Parse(m(1))
+                rowindex = Integer.Parse(m(2))
+                Dim cellwidth = Integer.Parse(m(3))
+                If limit = 0 And Strings.Left(ctrl.text, 1) <> ";" And limit = 0 And Strings.Left(ctrl.text, 1) <> "#" Then
+                    If limit = 0 And Strings.Left(ctrl.text, 1) <> "[" Then
+                        Console.WriteLine("row,text: " & rowindex & " , " & ctrl.text)
+                        Try
+                            ' Four spaces indent keys under their sections. The row suffix makes a
+                            ' duplicate possible only for the same row.
+                            _KeyList.Add("    " & ctrl.Text & " (" & rowindex & ")", rowindex)
+                        Catch ex As ArgumentException
+                            MsgBox("Dupe Keys in keylist")
+                        End Try
+                    ElseIf limit = 0 And Strings.Left(ctrl.text, 1) = "[" Then
+                        Try
+                            _KeyList.Add("" & ctrl.text & " (" & rowindex & ")", rowindex)
+                        Catch ex As ArgumentException
+                            MsgBox("Dupe Secions in keylist")
+                        End Try
+                    End If
+                End If
+            End If
+            ' This assumes the cell's row index does not exceed the .ini row count.
+            Form2.ProgBar.Value = rowindex
+        Next
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Me.SuspendLayout()
+        '
+        'Form1
+        '
+        Me.AllowDrop = True
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScroll = True
+        Me.AutoSize = True
+        Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
+        Me.ClientSize = New System.Drawing.Size(917, 576)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.Fixed3D
+        Me.Name = "Form1"
+        Me.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Show
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Form1"
+        Me.ResumeLayout(False)
+
+    End Sub
+
+
+End Class
