@@ -65,6 +65,63 @@ Partial Public Class Form1
 
     End Sub
 
+    ''' <summary>
+    ''' PicSwap's counterpart for a plain file: its details go to picboxinfo. Where schema field 8 is
+    ''' CHECK, a missing file is marked red and an existing one white.
+    ''' </summary>
+    Private Sub FileSwap(ByVal sender As Object, ByVal e As EventArgs)
+        If sender.text = Nothing Then
+            picboxinfo.Text = "This field is null. Please enter some data."
+            Exit Sub
+        End If
+        Dim fields() As String = sender.tag.split(",")
+        If _schema(fields(3))(7) = "FILENAME" Or Not IsValidFileNameOrPath(sender.text) Then
+            Exit Sub
+        End If
+        Dim myFile As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(sender.text)
+        If myFile.Exists Then
+            picboxinfo.Text = "Filename: " & myFile.Name & vbCrLf &
+                "Extention: " & myFile.Extension & vbCrLf &
+                "Filesize: " & Format(myFile.Length / 1024, "###,###,##0.00") & " kB"
+        Else
+            picboxinfo.Text = "File does not exist!!"
+        End If
+        ' A PIC line may end at field 7, so field 8 is read only where it exists.
+        If _schema(fields(3)).Length > 8 AndAlso _schema(fields(3))(8) = "CHECK" Then
+            sender.backcolor = If(myFile.Exists, Color.White, Color.Red)
+            sender.forecolor = If(myFile.Exists, Color.Black, Color.White)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' FileSwap for a folder: its details, or "Folder does not exist!!", go to picboxinfo.
+    ''' </summary>
+    Private Sub FolderSwap(ByVal sender As Object, ByVal e As EventArgs)
+        If sender.text = Nothing Then
+            picboxinfo.Text = "This field is null. Please enter some data."
+        ElseIf IsValidFileNameOrPath(sender.text) Then
+            Dim myDir As IO.DirectoryInfo = My.Computer.FileSystem.GetDirectoryInfo(sender.text)
+            If myDir.Exists Then
+                picboxinfo.Text = "Folder: " & myDir.FullName & vbCrLf &
+                    "Files: " & myDir.GetFiles.Length & vbCrLf &
+                    "Folders: " & myDir.GetDirectories.Length
+            Else
+                picboxinfo.Text = "Folder does not exist!!"
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Tells an image file by its extension alone; the file is not opened.
+    ''' </summary>
+    Function IsValidImage(name As String) As Boolean
+        Select Case IO.Path.GetExtension(name).ToLower
+            Case ".bmp", ".gif", ".jpg", ".jpeg", ".png", ".tif", ".tiff", ".ico"
+                Return True
+        End Select
+        Return False
+    End Function
+
     Function IsValidFileNameOrPath(name As String) As Boolean
         ' Determines if the name is Nothing.
         Console.WriteLine("IsValidFileNameOrPath")

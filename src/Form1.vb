@@ -139,6 +139,86 @@ Partial Public Class Form1
         End Try
     End Sub
 
+    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Form2.Show()
+        ParseCmdParams()
+        Open_Ini()
+        Form2.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Everything the start does once the command line is read: loads the ini and its schema (or the
+    ''' default schema), builds the panels and buttons, and draws the table.
+    ''' </summary>
+    Private Sub Open_Ini()
+        Default_file_locations()
+        Ini_to_Vars()
+        ' Settings row: title, header texts, section, header, locked key, locked value and comment
+        ' colours, no logo path (19), no description (31).
+        _SchemaDefaultSetup = "IniRedit|Key|Value|SteelBlue|White|||LightSteelBlue|Black||LightGray|Black|LightGray|Black|Honeydew|DarkGreen||||" & New String("|"c, 12)
+        _SchemaDefault = "[*]|No schema line names this key.|EDIT||EDIT|TEXT||||"
+        If _irefile <> Nothing Then
+            Ire_to_Vars()
+        Else
+            _schema = {_SchemaDefaultSetup.Split("|"c), _SchemaDefault.Split("|"c)}
+        End If
+        Ini_Adjuasts()
+
+        Me.Icon = My.Resources.Pencilx64
+        Panel1 = New Panel With {.Location = New Point(5, 5), .Size = New Size(650, 565), .AutoScroll = True}
+        Panel2 = New Panel With {.Location = New Point(660, 5), .Size = New Size(210, 565)}
+        Me.Controls.AddRange({Panel1, Panel2})
+        helptext = New RichTextBox With {.Location = New Point(5, 170), .Size = New Size(200, 115), .ReadOnly = True}
+        picbox = New PictureBox With {.Location = New Point(5, 345), .Size = New Size(200, 100), .BackgroundImageLayout = ImageLayout.Zoom}
+        picboxinfo = New RichTextBox With {.Location = New Point(5, 450), .Size = New Size(200, 85), .ReadOnly = True}
+        _ProgBar = New ProgressBar With {.Location = New Point(5, 540), .Size = New Size(200, 15)}
+        Panel2.Controls.AddRange({helptext, picbox, picboxinfo, _ProgBar})
+        TTDynamic = New ToolTip
+        _CntSecJump = New ComboBox
+        _CntKeyJump = New ComboBox
+        _SecList = New Dictionary(Of String, Integer)
+        _KeyList = New Dictionary(Of String, Integer)
+        _SelCopyList = New List(Of Integer)
+        _irtVars = New Dictionary(Of String, String)
+        _DarkColors = "Black;Blue;Brown;DarkBlue;DarkGreen;DarkMagenta;DarkOliveGreen;DarkRed;DarkSlateBlue;DarkSlateGray;DarkViolet;DimGray;Firebrick;Green;Indigo;Maroon;MediumBlue;MidnightBlue;Navy;Purple;SaddleBrown;Teal"
+        _DarkColsArray = _DarkColors.Split(";"c)
+        _DarkColorsList = New List(Of String)(_DarkColsArray)
+        ReDim cellsize(2)
+        cellsize(1) = New Size(200, 20)
+        cellsize(2) = New Size(390, 20)
+        selbuttonsize = New Size(15, 20)
+        tableBase = New Point(25, 75)
+        _SelRow = -1
+        _SelNone = Color.LightGray
+        _SelColor = Color.Blue
+        _SelCopyColor = Color.Orange
+        _BlankIniLineHandler = "="
+        _NoEqualsIniAdjunct = "="
+        _SectionCol2 = "="
+
+        _ButtInsRow = Add_Button("Insert Rows", Nothing, 5, 5, AddressOf Insert_Row)
+        _ButtDel = Add_Button("Delete Rows", Nothing, 105, 5, AddressOf Delete_Rows)
+        _ButtCopy = Add_Button("Copy Rows", Nothing, 5, 32, AddressOf Copy_Rows)
+        _ButtRefr = Add_Button("Refresh", My.Resources.refresh, 105, 32, AddressOf Refresh_Table)
+        _ButtRUp = Add_Button("Row Up", My.Resources.row_up, 5, 59, AddressOf Move_Row_Up)
+        _ButtRDown = Add_Button("Row Down", My.Resources.row_down, 105, 59, AddressOf Move_Row_Down)
+        _ButtSave = Add_Button("Save", Nothing, 5, 86, AddressOf Save_Ini)
+        _ButtSaveAs = Add_Button("Save As", Nothing, 105, 86, AddressOf Save_As)
+        _ButtMakeIRE = Add_Button("Make IRE", Nothing, 5, 113, AddressOf Make_IRE)
+        _ButtNoteP = Add_Button("Notepad", My.Resources.Notepad, 105, 113, Nothing)
+        Add_Button("Exit", My.Resources._exit, 5, 140, AddressOf Exit_App)
+
+        Draw_Table()
+    End Sub
+
+    Private Function Add_Button(text As String, img As Image, x As Integer, y As Integer, handler As EventHandler) As Button
+        Dim butt As New Button With {.Text = text, .Image = img, .Location = New Point(x, y), .Size = New Size(95, 25),
+                                     .TextImageRelation = TextImageRelation.ImageBeforeText}
+        If handler IsNot Nothing Then AddHandler butt.Click, handler
+        Panel2.Controls.Add(butt)
+        Return butt
+    End Function
+
     Public Sub Ini_to_Vars()
         Dim QuestionRow As Boolean = False
 

@@ -1,0 +1,27 @@
+Public Class StartTests
+    Private Const Ini As String = "; sample" & vbLf & "[Main]" & vbLf & "Name=Alice" & vbLf & "Port=8080" & vbLf & vbLf & "[Paths]" & vbLf & "Home=/tmp" & vbLf
+
+    <Fact>
+    Sub OpensWithoutSchemaAndSavesAnEditToANewFile()
+        Dim dir As String = Folder("a.ini", Ini)
+        Dim f As Form1 = Open(Path.Combine(dir, "a.ini"), "_inifileout", Path.Combine(dir, "out.ini"))
+        Cell(f, 2, 1).Text = "Bob"
+        Click(f, "Save_Ini")
+        Assert.Equal({"; sample", "[Main]", "Name=Bob", "Port=8080", "", "[Paths]", "Home=/tmp"},
+                     File.ReadAllLines(Path.Combine(dir, "out.ini")))
+    End Sub
+
+    <Fact>
+    Sub OpensWithTheSchemaBesideTheIni()
+        Dim dir As String = Folder("a.ini", Ini, "a.ire",
+            "Demo|Setting|Value|Navy|White|||Gray|White||LightGray|Black|LightGray|Black|Honeydew|DarkGreen" & New String("|"c, 16) & "About" & vbLf &
+            "Name|The user name|LOCK|User name|EDIT|TEXT" & vbLf)
+        Dim f As Form1 = Open(Path.Combine(dir, "a.ini"))
+        Dim panel As Panel = GetF(f, "Panel1")
+        Assert.Contains(panel.Controls.Cast(Of Control), Function(c) c.Text = "Demo")
+        Dim key As TextBox = Cell(f, 2, 0)
+        Assert.Equal("User name", key.Text)
+        Assert.True(key.ReadOnly)
+        Assert.False(CType(Cell(f, 3, 0), TextBox).ReadOnly)
+    End Sub
+End Class
