@@ -810,7 +810,7 @@ Partial Public Class Form1
         _CntKeyJump.ValueMember = "Value"
         ' The bound items must expose Key and Value properties for DisplayMember and ValueMember
         ' to resolve.
-        _CntKeyJump.DataSource = New BindingSource(_KeyList, Nothing)
+        _CntKeyJump.DataSource = New BindingSource(_KeyList.ToList(), Nothing)
         _CntKeyJump.DropDownStyle = ComboBoxStyle.DropDown
         _CntKeyJump.AutoCompleteMode = AutoCompleteMode.SuggestAppend
         _CntKeyJump.AutoCompleteSource = AutoCompleteSource.ListItems
@@ -829,7 +829,7 @@ Partial Public Class Form1
         _CntSecJump.Name = "_CntSecJump"
         _CntSecJump.DisplayMember = "Key"
         _CntSecJump.ValueMember = "Value"
-        _CntSecJump.DataSource = New BindingSource(_SecList, Nothing)
+        _CntSecJump.DataSource = New BindingSource(_SecList.ToList(), Nothing)
         _CntSecJump.DropDownStyle = ComboBoxStyle.DropDown
         _CntSecJump.AutoCompleteMode = AutoCompleteMode.SuggestAppend
         _CntSecJump.AutoCompleteSource = AutoCompleteSource.ListItems

@@ -47,6 +47,7 @@ Partial Public Class Form1
         If _CntKeyJump.SelectedItem Is Nothing = False Then
             _gb(CInt(_CntKeyJump.SelectedValue)).BackColor = Color.Green
             _gb(CInt(_CntKeyJump.SelectedValue)).Focus()
+            Panel1.ScrollControlIntoView(_gb(CInt(_CntKeyJump.SelectedValue)))
             _gb(_LastFindSecKey).BackColor = _SelNone
             _LastFindSecKey = CInt(_CntKeyJump.SelectedValue)
         End If
@@ -62,6 +63,7 @@ Partial Public Class Form1
             End Try
 
             _gb(CInt(_CntSecJump.SelectedValue)).Focus()
+            Panel1.ScrollControlIntoView(_gb(CInt(_CntSecJump.SelectedValue)))
             _gb(_LastFindSecKey).BackColor = _SelNone
             _LastFindSecKey = CInt(_CntSecJump.SelectedValue)
 

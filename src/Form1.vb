@@ -142,6 +142,19 @@ Partial Public Class Form1
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Form2.Show()
         ParseCmdParams()
+        If _cmdhelp Then
+            MsgBox("IniRedit.exe [FILE.ini] [switches]" & vbLf &
+                   "FILE.ini or -f FILE: the ini file to open" & vbLf &
+                   "-d FILE: save to this file instead" & vbLf &
+                   "-i FILE: the schema (.ire) to use" & vbLf &
+                   "-s SECTION: start at this section" & vbLf &
+                   "-so: with -s, load only that section" & vbLf &
+                   "-b yes/no: back the ini up into backupini before editing" & vbLf &
+                   "-l: one-column mode for lists" & vbLf &
+                   "-w: Save writes the file and closes IniRedit" & vbLf &
+                   "-h: this help", MsgBoxStyle.OkOnly, "IniRedit")
+            End
+        End If
         Open_Ini()
         Form2.Close()
     End Sub
@@ -152,6 +165,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub Open_Ini()
         Default_file_locations()
+        If Not _cmd1LineMode Then CheckForSingleColumn()
         Ini_to_Vars()
         ' Settings row: title, header texts, section, header, locked key, locked value and comment
         ' colours, no logo path (19), no description (31).
@@ -202,13 +216,18 @@ Partial Public Class Form1
         _ButtRefr = Add_Button("Refresh", My.Resources.refresh, 105, 32, AddressOf Refresh_Table)
         _ButtRUp = Add_Button("Row Up", My.Resources.row_up, 5, 59, AddressOf Move_Row_Up)
         _ButtRDown = Add_Button("Row Down", My.Resources.row_down, 105, 59, AddressOf Move_Row_Down)
-        _ButtSave = Add_Button("Save", Nothing, 5, 86, AddressOf Save_Ini)
+        _ButtSave = Add_Button("Save", Nothing, 5, 86, If(_cmdCPWB, New EventHandler(AddressOf Save_Ini_CPWB), AddressOf Save_Ini))
         _ButtSaveAs = Add_Button("Save As", Nothing, 105, 86, AddressOf Save_As)
         _ButtMakeIRE = Add_Button("Make IRE", Nothing, 5, 113, AddressOf Make_IRE)
         _ButtNoteP = Add_Button("Notepad", My.Resources.Notepad, 105, 113, Nothing)
         Add_Button("Exit", My.Resources._exit, 5, 140, AddressOf Exit_App)
 
         Draw_Table()
+        If _cmdSecJump <> "" Then
+            ' Picked as from the list, so SecSelJump marks and focuses the section's row.
+            _CntSecJump.SelectedIndex = -1
+            _CntSecJump.SelectedIndex = _CntSecJump.FindString("[" & _cmdSecJump & "] (")
+        End If
     End Sub
 
     Private Function Add_Button(text As String, img As Image, x As Integer, y As Integer, handler As EventHandler) As Button

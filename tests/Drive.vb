@@ -15,14 +15,19 @@ Friend Module Drive
         Return dir
     End Function
 
-    ''' <summary>Opens the ini with the command-line fields given as name/value pairs.</summary>
+    ''' <summary>
+    ''' Shows the form with the command-line fields given as name/value pairs; its Load runs Open_Ini
+    ''' as Form1_Load does after ParseCmdParams.
+    ''' </summary>
     Function Open(ini As String, ParamArray cmd() As Object) As Form1
         Dim f As New Form1()
         SetF(f, "_inifile", ini)
         For i As Integer = 0 To cmd.Length - 1 Step 2
             SetF(f, cmd(i), cmd(i + 1))
         Next
-        Run(f, "Open_Ini")
+        RemoveHandler f.Load, [Delegate].CreateDelegate(GetType(EventHandler), f, GetType(Form1).GetMethod("Form1_Load", Flags))
+        AddHandler f.Load, Sub() Run(f, "Open_Ini")
+        f.Show()
         Return f
     End Function
 
@@ -41,6 +46,11 @@ Friend Module Drive
     ''' <summary>Runs a button's handler as a click does.</summary>
     Sub Click(f As Form1, name As String)
         Run(f, name, Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Clicks a button through the handler that the start wired to it.</summary>
+    Sub Press(f As Form1, button As String)
+        GetType(Button).GetMethod("OnClick", Flags).Invoke(GetF(f, button), {EventArgs.Empty})
     End Sub
 
     ''' <summary>The table's control for an ini row and column (0 key, 1 value).</summary>
