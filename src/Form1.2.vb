@@ -583,6 +583,7 @@ Partial Public Class Form1
                         ' --------------SYSCOL----------
                     ElseIf _schema(_SchemaLineMatch)(5) = "SYSCOL" Then
                         ReDim Preserve g(row)
+                        _Combos = g
                         g(row) = New ComboBox
                         g(row).Size = cellsize(2)
 

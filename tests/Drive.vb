@@ -50,7 +50,12 @@ Friend Module Drive
 
     ''' <summary>Clicks a button through the handler that the start wired to it.</summary>
     Sub Press(f As Form1, button As String)
-        GetType(Button).GetMethod("OnClick", Flags).Invoke(GetF(f, button), {EventArgs.Empty})
+        Fire(GetF(f, button), "OnClick")
+    End Sub
+
+    ''' <summary>Raises a control's event (OnClick, OnLostFocus...) as the user's action does.</summary>
+    Sub Fire(c As Control, method As String, Optional e As EventArgs = Nothing)
+        c.GetType().GetMethod(method, Flags).Invoke(c, {If(e, EventArgs.Empty)})
     End Sub
 
     ''' <summary>The table's control for an ini row and column (0 key, 1 value).</summary>
