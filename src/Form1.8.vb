@@ -230,7 +230,7 @@ Partial Public Class Form1
         Dim op As OpenFileDialog = New OpenFileDialog()
         op.Title = "Open IRE Template file Dialog"
         op.InitialDirectory = IO.Path.GetDirectoryName( _
-            System.Reflection.Assembly.GetExecutingAssembly.CodeBase) & "\Templates"
+            System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Templates"
         op.DefaultExt = "irt"
         op.Filter = "Template files (*.irt)|*.irt|" & _
                         "All files (*.*)|*.*"

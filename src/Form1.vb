@@ -219,7 +219,7 @@ Partial Public Class Form1
         _ButtSave = Add_Button("Save", Nothing, 5, 86, If(_cmdCPWB, New EventHandler(AddressOf Save_Ini_CPWB), AddressOf Save_Ini))
         _ButtSaveAs = Add_Button("Save As", Nothing, 105, 86, AddressOf Save_As)
         _ButtMakeIRE = Add_Button("Make IRE", Nothing, 5, 113, AddressOf Make_IRE)
-        _ButtNoteP = Add_Button("Notepad", My.Resources.Notepad, 105, 113, Nothing)
+        _ButtNoteP = Add_Button("Notepad", My.Resources.Notepad, 105, 113, Sub() Process.Start("notepad.exe", """" & _inifileout & """"))
         Add_Button("Exit", My.Resources._exit, 5, 140, AddressOf Exit_App)
 
         Draw_Table()
@@ -233,7 +233,7 @@ Partial Public Class Form1
     Private Function Add_Button(text As String, img As Image, x As Integer, y As Integer, handler As EventHandler) As Button
         Dim butt As New Button With {.Text = text, .Image = img, .Location = New Point(x, y), .Size = New Size(95, 25),
                                      .TextImageRelation = TextImageRelation.ImageBeforeText}
-        If handler IsNot Nothing Then AddHandler butt.Click, handler
+        AddHandler butt.Click, handler
         Panel2.Controls.Add(butt)
         Return butt
     End Function

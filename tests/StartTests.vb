@@ -25,3 +25,23 @@ Public Class StartTests
         Assert.False(CType(Cell(f, 3, 0), TextBox).ReadOnly)
     End Sub
 End Class
+
+Public Class NotepadTests
+    <Fact>
+    Sub NotepadButtonOpensTheSavedIni()
+        Dim dir As String = Folder("a.ini", "[Main]" & vbLf & "Name=Alice" & vbLf)
+        ' A notepad.exe of the test's own on PATH copies the file it is handed to "seen".
+        Dim seen As String = Path.Combine(dir, "seen")
+        File.WriteAllText(Path.Combine(dir, "notepad.exe"), "#!/bin/sh" & vbLf & "cp ""$1"" " & seen & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(dir, "notepad.exe")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", dir & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Dim f As Form1 = Open(Path.Combine(dir, "a.ini"), "_inifileout", Path.Combine(dir, "out.ini"))
+        Click(f, "Save_Ini")
+        Press(f, "_ButtNoteP")
+        For i As Integer = 1 To 100
+            If File.Exists(seen) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal("[Main]" & vbLf & "Name=Alice" & vbLf, File.ReadAllText(seen))
+    End Sub
+End Class
