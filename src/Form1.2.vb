@@ -529,12 +529,11 @@ Partial Public Class Form1
                             a.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
 
                             AddHandler a.MouseHover, AddressOf Mouse_hover
-                            ' FileSwap and PicSwap both run once when the window handle is
-                            ' created, whatever fields 7 and 8 chose. The TextChanged hooks were
-                            ' added after the ini text was set, so loading the value alone does
-                            ' not raise them.
+                            ' FileSwap runs once when the window handle is created, and PicSwap too
+                            ' for a PIC cell. The TextChanged hooks were added after the ini text
+                            ' was set, so loading the value alone does not raise them.
                             AddHandler a.HandleCreated, AddressOf FileSwap
-                            AddHandler a.HandleCreated, AddressOf PicSwap
+                            If _schema(_SchemaLineMatch)(7) = "PIC" Then AddHandler a.HandleCreated, AddressOf PicSwap
                             Panel1.Controls.Add(a)
                         End If
 
@@ -671,7 +670,6 @@ Partial Public Class Form1
                         f.location = New Point(x, y)
 
                         If col < _ini(row).Length Then 'ini is short (missing results set if the case)
-                            f.Text = _ini(row)(col)
 
                             If _schema(_SchemaLineMatch)(4) = "EDIT" Then
                                 f.Enabled = True
@@ -698,6 +696,8 @@ Partial Public Class Form1
                                 f.Format = DateTimePickerFormat.Custom
                                 f.CustomFormat = _schema(_SchemaLineMatch)(8)
                             End If
+                            ' The text is parsed in the format chosen above.
+                            f.Text = _ini(row)(col)
 
 
                             f.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch

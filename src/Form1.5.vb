@@ -398,7 +398,7 @@ Partial Public Class Form1
         Draw_Table()
 
         ' This must run before _SelCopyList.Clear, because Max on an empty list throws.
-        _gb(_SelCopyList.Max).Focus() 'focus on the last line
+        _gb(Math.Min(_SelCopyList.Max, _gb.Length - 1)).Focus() 'focus on the last line
 
         _SelRow = -1 'reset from last time to bypass the above warning due to Lower than reference
         _SelCopyList.Clear()

@@ -362,7 +362,8 @@ Partial Public Class Form1
             _am = _am & "FF"
         End If
 
-        For Each item As KeyValuePair(Of String, String) In colterms
+        ' The values are joined in A, R, G, B order whatever order the mask named them in.
+        For Each item As KeyValuePair(Of String, String) In colterms.OrderBy(Function(kv) "ARGB".IndexOf(kv.Key))
 
             'handle alpha value cases
             If item.Key = "A" And Not item.Value = "FF" Then

@@ -1,5 +1,5 @@
 Public Class MakeIreTests
-    <Fact>
+    <Fact, Trait("Job", "14")>
     Sub SecondStepLaysOutTheTemplateFieldsOfEachKey()
         Dim dir As String = Folder("a.ini", "[Main]" & vbLf & "Name=Alice" & vbLf & "Port=8080" & vbLf)
         Dim f As Form1 = Open(Path.Combine(dir, "a.ini"))

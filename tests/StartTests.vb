@@ -1,7 +1,7 @@
 Public Class StartTests
     Private Const Ini As String = "; sample" & vbLf & "[Main]" & vbLf & "Name=Alice" & vbLf & "Port=8080" & vbLf & vbLf & "[Paths]" & vbLf & "Home=/tmp" & vbLf
 
-    <Fact>
+    <Fact, Trait("Job", "1")>
     Sub OpensWithoutSchemaAndSavesAnEditToANewFile()
         Dim dir As String = Folder("a.ini", Ini)
         Dim f As Form1 = Open(Path.Combine(dir, "a.ini"), "_inifileout", Path.Combine(dir, "out.ini"))
@@ -9,9 +9,11 @@ Public Class StartTests
         Click(f, "Save_Ini")
         Assert.Equal({"; sample", "[Main]", "Name=Bob", "Port=8080", "", "[Paths]", "Home=/tmp"},
                      File.ReadAllLines(Path.Combine(dir, "out.ini")))
+        ' -d: the file that was opened stays as it was.
+        Assert.Equal(Ini, File.ReadAllText(Path.Combine(dir, "a.ini")))
     End Sub
 
-    <Fact>
+    <Fact, Trait("Job", "2")>
     Sub OpensWithTheSchemaBesideTheIni()
         Dim dir As String = Folder("a.ini", Ini, "a.ire",
             "Demo|Setting|Value|Navy|White|||Gray|White||LightGray|Black|LightGray|Black|Honeydew|DarkGreen" & New String("|"c, 16) & "About" & vbLf &
@@ -23,11 +25,17 @@ Public Class StartTests
         Assert.Equal("User name", key.Text)
         Assert.True(key.ReadOnly)
         Assert.False(CType(Cell(f, 3, 0), TextBox).ReadOnly)
+        Fire(key, "OnMouseHover")
+        Assert.Equal("The user name", CType(GetF(f, "helptext"), RichTextBox).Text)
+        ' A locked key shown under another name is saved under its own.
+        SetF(f, "_inifileout", Path.Combine(dir, "out.ini"))
+        Click(f, "Save_Ini")
+        Assert.Contains("Name=Alice", File.ReadAllLines(Path.Combine(dir, "out.ini")))
     End Sub
 End Class
 
 Public Class NotepadTests
-    <Fact>
+    <Fact, Trait("Job", "15")>
     Sub NotepadButtonOpensTheSavedIni()
         Dim dir As String = Folder("a.ini", "[Main]" & vbLf & "Name=Alice" & vbLf)
         ' A notepad.exe of the test's own on PATH copies the file it is handed to "seen".
