@@ -142,10 +142,10 @@ Partial Public Class Form1
                             Else
                                 Console.WriteLine("Selected Row DOES NOT have Friendly AND LOCK enabled on col1...")
                                 Console.WriteLine("Writing from Control text to" & s)
-                                ' The copied value is read back from _ini(cpy) after
-                                ' Get_ControlContents runs, not from the control on screen.
+                                ' The copied value is the on-screen text, which
+                                ' Get_ControlContents leaves in Get_Ctrl_Ret.
                                 Call Get_ControlContents(cpy, col)
-                                Temp_Array(row + _SelCopyList.IndexOf(cpy), col) = _ini(cpy)(col)
+                                Temp_Array(row + _SelCopyList.IndexOf(cpy), col) = Get_Ctrl_Ret
                             End If
                             ' Section headers get a random " (n)" suffix, with n in [1, 10001), so
                             ' the copy does not repeat the section name exactly. CStr of the

@@ -78,8 +78,10 @@ Partial Public Class Form1
         If _schema(fields(3))(7) = "FILENAME" Or Not IsValidFileNameOrPath(sender.text) Then
             Exit Sub
         End If
-        Dim myFile As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(sender.text)
-        If myFile.Exists Then
+        ' File.Exists takes any text typed on the way to a path, such as a folder ending in "/".
+        Dim exists As Boolean = IO.File.Exists(sender.text)
+        If exists Then
+            Dim myFile As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(sender.text)
             picboxinfo.Text = "Filename: " & myFile.Name & vbCrLf &
                 "Extention: " & myFile.Extension & vbCrLf &
                 "Filesize: " & Format(myFile.Length / 1024, "###,###,##0.00") & " kB"
@@ -88,8 +90,8 @@ Partial Public Class Form1
         End If
         ' A PIC line may end at field 7, so field 8 is read only where it exists.
         If _schema(fields(3)).Length > 8 AndAlso _schema(fields(3))(8) = "CHECK" Then
-            sender.backcolor = If(myFile.Exists, Color.White, Color.Red)
-            sender.forecolor = If(myFile.Exists, Color.Black, Color.White)
+            sender.backcolor = If(exists, Color.White, Color.Red)
+            sender.forecolor = If(exists, Color.Black, Color.White)
         End If
     End Sub
 

@@ -87,7 +87,6 @@ Partial Public Class Form1
                         MsgBox("The ire file passed via the -i switch does not " & _
                                "exist:" & vbLf & CmdParams(i + 1) & vbLf & _
                                "Starting without one...")
-                        End
                     End If
                 ElseIf CmdParams(i) = "-s" Then 'jump to the following Section of the ini
                     ' The ini is searched for the bracketed name, so "-s Main" looks for "[Main]".
@@ -190,17 +189,6 @@ Partial Public Class Form1
     Public Sub Make_IRE(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim SecPart2Schema As New Generic.List(Of String)
         Console.WriteLine(">>> SUB: MAKE IRE")
-#Region "Set Buttons to disabled"
-        _ButtInsRow.Enabled = False
-        _ButtDel.Enabled = False
-        _ButtCopy.Enabled = False
-        _ButtRUp.Enabled = False
-        _ButtRDown.Enabled = False
-        _ButtSave.Enabled = False
-        _ButtSaveAs.Enabled = False
-        _ButtRefr.Enabled = False
-        _ButtNoteP.Enabled = False
-#End Region
 #Region "Check if IRE file already exists. If does then abort."
         If Not _irefile = "" Then
             MsgBox("An IRE file already exists for this INI - either in the same" & _
@@ -277,11 +265,12 @@ Partial Public Class Form1
             ' check is case-sensitive.
             If Strings.Left(kv.Key, 1) = "[" And Not Strings.Left(kv.Key, 14) = "[IRE SETTINGS]" Then
                 SecPart2Schema.Add(kv.Key)
-                ' Each choice is followed by "#", so keys [A] and [B] give "[A]#[B]#".
+                ' Each choice is followed by "#", and the last "#" is trimmed below, so keys [A]
+                ' and [B] give "[A]#[B]".
                 _secSchema &= kv.Key & "#"
             End If
         Next
-        _secSchema = _secSchema.TrimEnd("¬"c)
+        _secSchema = _secSchema.TrimEnd("#"c)
 #End Region
 
 #Region "Populate the Sections edit fields in _ini to build the foundations of the IRE file"
@@ -304,6 +293,17 @@ Partial Public Class Form1
         Next
 #End Region
 
+#Region "Set Buttons to disabled"
+        _ButtInsRow.Enabled = False
+        _ButtDel.Enabled = False
+        _ButtCopy.Enabled = False
+        _ButtRUp.Enabled = False
+        _ButtRDown.Enabled = False
+        _ButtSave.Enabled = False
+        _ButtSaveAs.Enabled = False
+        _ButtRefr.Enabled = False
+        _ButtNoteP.Enabled = False
+#End Region
 #Region "Run similar routine in Refresh_Table to prepare panel, but no need to update rows"
         Panel1.Controls.Clear()
         Draw_Table()

@@ -55,11 +55,12 @@ Public Class RowTests
     <Fact, Trait("Job", "5")>
     Sub CopyPutsTheMarkedRowsAboveTheSelectedOne()
         Dim f As Form1 = OpenRows()
+        Cell(f, 1, 1).Text = "11"
         RowClick(f, 3, MouseButtons.Right)
         RowClick(f, 1, MouseButtons.Right)
         RowClick(f, 2, MouseButtons.Left)
         Click(f, "Copy_Rows")
-        Assert.Equal({"[Main]=", "A=1", "C=3", "A=1", "B=2", "C=3"}, Rows(f))
+        Assert.Equal({"[Main]=", "A=11", "C=3", "A=11", "B=2", "C=3"}, Rows(f))
     End Sub
 
     <Fact, Trait("Job", "5")>

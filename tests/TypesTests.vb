@@ -78,9 +78,11 @@ Public Class TypesTests
         Dim doc As TextBox = Cell(f, 1, 1)
         Assert.Equal(Color.White, doc.BackColor)
         Assert.Equal(Color.Red, CType(Cell(f, 2, 1), TextBox).BackColor)
-        doc.Text = Path.Combine(dir, "gone.txt")
-        Assert.Equal(Color.Red, doc.BackColor)
-        Assert.Equal("File does not exist!!", Info(f))
+        For Each typed As String In {Path.Combine(dir, "gone.txt"), dir & "/"}
+            doc.Text = typed
+            Assert.Equal(Color.Red, doc.BackColor)
+            Assert.Equal("File does not exist!!", Info(f))
+        Next
         doc.Text = Path.Combine(dir, "there.txt")
         Assert.StartsWith("Filename: there.txt", Info(f))
     End Sub
