@@ -778,16 +778,18 @@ Partial Public Class Form1
                     Else '------------FREE----
                         ' Any type not handled above gets a plain editable box in BurlyWood, so an
                         ' unrecognised schema type stands out.
-                        a = New TextBox
-                        a.Size = cellsize(2)
+                        If col < _ini(row).Length Then 'ini is short (missing results set if the case)
+                            a = New TextBox
+                            a.Size = cellsize(2)
 
-                        a.Location = New Point(x, y)
-                        a.Enabled = True
-                        a.BackColor = Color.BurlyWood 'unknown this should be reported to the user
-                        a.Text = _ini(row)(col)
-                        a.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
-                        AddHandler a.MouseHover, AddressOf Mouse_hover
-                        Panel1.Controls.Add(a)
+                            a.Location = New Point(x, y)
+                            a.Enabled = True
+                            a.BackColor = Color.BurlyWood 'unknown this should be reported to the user
+                            a.Text = _ini(row)(col)
+                            a.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            AddHandler a.MouseHover, AddressOf Mouse_hover
+                            Panel1.Controls.Add(a)
+                        End If
                     End If
 
 

@@ -29,6 +29,7 @@ Partial Public Class Form1
         ' Assigning the measured Single to an Integer rounds it, and the text is wrapped at the
         ' box's current width.
         Charcount = tmpGraphics.MeasureString(sender.Text, sender.Font, sender.Width).Height + 10
+        tmpGraphics.Dispose()
 
         If Charcount > 200 Then
             Charcount = 200
@@ -155,7 +156,8 @@ Partial Public Class Form1
         Dim mytest As Object
         ' Split the tag to determine row, schema index, etc.
         Dim _Info() As String = Split(sender.Tag, ",")
-        Dim tmpnum As Double = 0
+        ' NaN until a number is parsed, so that zero is checked like any other value.
+        Dim tmpnum As Double = Double.NaN
         mytest = IsNumeric(sender.text)
 
         ' If we a non-numeric character, highlight, error message and exit.
@@ -204,9 +206,8 @@ Partial Public Class Form1
             End If
         End If
 
-        ' A value of exactly zero returns here, before the min and max checks and before any red
-        ' highlight or message is cleared.
-        If tmpnum = 0 Then
+        ' Only a value that was never parsed returns here, before the min and max checks.
+        If Double.IsNaN(tmpnum) Then
             Console.WriteLine("Numeric not set. returning.")
             Exit Sub
         End If

@@ -119,14 +119,14 @@ Partial Public Class Form1
                             Dim TmpStr As String
                             ' For DLIST the first character of the text is the list separator. For
                             ' example, ",a" + CRLF + "b" gives the separator "," and the stored
-                            ' value "a,b". The text must hold at least that character, because
-                            ' Remove(0, 1) throws on an empty string.
+                            ' value "a,b". An emptied box saves an empty value and leaves the
+                            ' .ire as it is.
                             TmpStr = Strings.Left(c.Text, 1)
 
                             Dim tmp_valx As String
-                            tmp_valx = c.Text.Remove(0, 1)
+                            tmp_valx = Mid(c.Text, 2)
                             Lines_tmp(i, t) = tmp_valx.Replace(vbCr, "").Replace(vbLf, TmpStr)
-                            Ire_DLIST_update(s, TmpStr)
+                            If TmpStr <> "" Then Ire_DLIST_update(s, TmpStr)
                         ElseIf _schema(s)(5) = "RTEXT" Then
                             Dim TmpStr, ElementsX, c2 As String
                             ' For RTEXT the separator comes from schema column 6 instead of the
@@ -288,9 +288,9 @@ Partial Public Class Form1
                             TmpStr = Strings.Left(c.Text, 1)
 
                             Dim tmp_valx As String
-                            tmp_valx = c.Text.Remove(0, 1)
+                            tmp_valx = Mid(c.Text, 2)
                             Lines_tmp(i, t) = tmp_valx.Replace(vbCr, "").Replace(vbLf, TmpStr)
-                            Ire_DLIST_update(s, TmpStr)
+                            If TmpStr <> "" Then Ire_DLIST_update(s, TmpStr)
                         ElseIf _schema(s)(5) = "RTEXT" Then
                             Dim TmpStr, ElementsX, c2 As String
                             TmpStr = _schema(s)(6)
@@ -528,6 +528,15 @@ Partial Public Class Form1
                             StoreVal(2) = c.Text
                         End If
                     End If
+                ElseIf tagloc Like "Cell,*" Then
+                    ' Every other row keeps its on-screen text too, as Insert_Row does, because
+                    ' the table is redrawn from _ini.
+                    cellvals = Split(c.Tag, ",")
+                    tval = Integer.Parse(cellvals(1))
+                    sval = Integer.Parse(cellvals(3))
+                    If Not (tval = 0 And _schema(sval)(3) <> "" And _schema(sval)(2) = "LOCK") Then
+                        _ini(Integer.Parse(cellvals(2)))(tval) = c.Text
+                    End If
                 End If
             End If
         Next
@@ -557,8 +566,8 @@ Partial Public Class Form1
         'Then redraw the ini file as a table from the _ini array.
         Draw_Table()
 
-        ' Only the two swapped rows' on-screen text was copied into _ini before the controls were
-        ' cleared.
+        ' Every row's on-screen text, locked keys aside, was copied into _ini before the controls
+        ' were cleared.
         Me.Cursor = Cursors.Arrow
 
         'Select the newly lowered row.
@@ -719,6 +728,15 @@ Partial Public Class Form1
                             'is in the table).
                             StoreVal(2) = c.Text
                         End If
+                    End If
+                ElseIf tagloc Like "Cell,*" Then
+                    ' Every other row keeps its on-screen text too, as Insert_Row does, because
+                    ' the table is redrawn from _ini.
+                    cellvals = Split(c.Tag, ",")
+                    tval = Integer.Parse(cellvals(1))
+                    sval = Integer.Parse(cellvals(3))
+                    If Not (tval = 0 And _schema(sval)(3) <> "" And _schema(sval)(2) = "LOCK") Then
+                        _ini(Integer.Parse(cellvals(2)))(tval) = c.Text
                     End If
                 End If
             End If

@@ -101,7 +101,8 @@ Partial Public Class Form1
                     Else 'IS the actual selected insert row
                         Console.WriteLine("IS Selected row. Insert original then add x number of blanks" & ini_row)
                         'here insert orig
-                        If _schema(Schema_Col)(3) <> "" And _schema(Schema_Col)(2) = "LOCK" Then
+                        ' As in the other rows, only a locked key is taken from _ini.
+                        If col = 0 And _schema(Schema_Col)(3) <> "" And _schema(Schema_Col)(2) = "LOCK" Then
                             temp_ini(ini_row, col) = _ini(ini_row)(col)
                         Else
                             temp_ini(ini_row, col) = Line.Text

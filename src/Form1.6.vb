@@ -133,7 +133,7 @@ Partial Public Class Form1
                         ' writes below depend on that.
                         For Each cpy In _SelCopyList
                             Console.WriteLine("Processing copy line: " & cpy)
-                            If Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
+                            If col = 0 And Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
                                 Console.WriteLine("Selected line has Friendly AND LOCK enabled on col 1...")
                                 Console.WriteLine("Writing from ini at row" & cpy & "to" & s)
                                 ' IndexOf returns the first match, so each copy gets its own slot
@@ -150,13 +150,14 @@ Partial Public Class Form1
                             ' Section headers get a random " (n)" suffix, with n in [1, 10001), so
                             ' the copy does not repeat the section name exactly. CStr of the
                             ' Single can include decimals.
-                            If Strings.Left(_ini(cpy)(col), 1) = "[" Then
+                            If col = 0 And Strings.Left(_ini(cpy)(col), 1) = "[" Then
                                 Temp_Array(row + _SelCopyList.IndexOf(cpy), col) = _ini(cpy)(col) & " (" & CStr(Rnd() * 10000 + 1) & ")"
                             End If
                         Next
 
-                        '--- Handle the Selected Row we want to be written to.
-                        If Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
+                        '--- Handle the Selected Row we want to be written to. As in the other rows, only a
+                        ' locked key is taken from _ini.
+                        If col = 0 And Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
                             ' IndexOf of the last entry plus 1 equals the copy count, so the
                             ' target row lands straight after the copies.
                             Temp_Array(row + _SelCopyList.IndexOf(cpy) + 1, col) = _ini(row)(col)

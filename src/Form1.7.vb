@@ -50,11 +50,15 @@ Partial Public Class Form1
                 ' shows as "1,234.60".
                 Dim fileSize As Double = myFile.Length / 1024
                 Dim BytesRounded = Format(fileSize, "###,###,##0.00")
-                picbox.BackgroundImage = Image.FromFile(sender.text)
+                ' The picture is loaded once, and the one it replaces is disposed, which frees its file.
+                Dim img As Image = Image.FromFile(sender.text)
+                Dim oldimg As Image = picbox.BackgroundImage
+                picbox.BackgroundImage = img
+                If oldimg IsNot Nothing Then oldimg.Dispose()
                 picboxinfo.Text = "Filename: " & myFile.Name & vbCrLf &
                     "Extention: " & myFile.Extension & vbCrLf &
-                    "Width: " & Image.FromFile(sender.text).Width & vbCrLf &
-                    "Height: " & Image.FromFile(sender.text).Height & vbCrLf &
+                    "Width: " & img.Width & vbCrLf &
+                    "Height: " & img.Height & vbCrLf &
                     "Filesize: " & BytesRounded & " kB"
             Else
                 picboxinfo.Text = "File does not exist!!"
@@ -299,12 +303,13 @@ Partial Public Class Form1
         End If
 
         'create regex value for hex or number to feed into the regex pattern
-        Dim ircolreg As String
+        ' Any other format keeps the empty pattern, which fails the mask test below.
+        Dim ircolreg As String = ""
         If _format = "HEX" Then
             ircolreg = "([A-Fa-f0-9][A-Fa-f0-9])"
         ElseIf _format = "DEC" Then
-            'this should check any number 1-255 https://regex101.com/
-            ircolreg = "([0-2][0-9][0-5])|([0-2][0-9][0-9])|([0-9][0-9])|[0-9]"
+            'this checks any number 0-255 https://regex101.com/
+            ircolreg = "(25[0-5])|(2[0-4][0-9])|([0-1][0-9][0-9])|([0-9][0-9])|[0-9]"
         End If
         Console.WriteLine("mask regex: " + Regex.Replace(_mask, ircolmask, "?")) 'use '?" here - colours will always fail the test O0.
         Console.WriteLine("text regex: " + Regex.Replace(_text, ircolreg, "?"))
@@ -471,6 +476,7 @@ Partial Public Class Form1
             ' push out the selected file to its owner.
             sender.Text = FilePath
         End If
+        OpenFileDialogue.Dispose()
 
     End Sub
 

@@ -98,8 +98,9 @@ Partial Public Class Form1
                                "Starting without one...")
                     End If
                 ElseIf CmdParams(i) = "-b" Then
-                    ' Only the exact value "no" turns backups off; any other value turns them on.
-                    If CmdParams(i + 1) = "no" Then
+                    ' Only the exact value "no" turns backups off; any other value, or none when -b
+                    ' is last, turns them on.
+                    If i < CmdParams.Length - 1 AndAlso CmdParams(i + 1) = "no" Then
                         _cmdbackup = False
                     Else
                         _cmdbackup = True
@@ -252,9 +253,11 @@ Partial Public Class Form1
                 _irtVars.Add(rline(0), rline(1))
             Catch ex As ArgumentException
                 MsgBox("Duplicate keys in your IRT file, please check. Duplicate key below. Returning..." + vbLf + rline(0))
+                reader.Close()
                 Exit Sub
             End Try
         End While
+        reader.Close()
 #End Region
 
 #Region "Construct base Sections schema from _irtVars dictionary"
@@ -405,6 +408,8 @@ Partial Public Class Form1
                         "Please ammend file then restart. Quitting.")
                 End
             End If
+            ' As in Ire_to_Vars, a line of exactly five gets an empty type.
+            If _schema(i).Length = 5 Then ReDim Preserve _schema(i)(5)
         Next
 
         ' Add a blank line at the end

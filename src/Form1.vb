@@ -318,6 +318,8 @@ Partial Public Class Form1
                     MsgBox("Error in your IRE file. Number of element properties is less than 5. Error on line: " & i & vbLf & "Line reads: " & vbLf & Lines(i) & vbLf & "Please ammend file then restart. Quitting.")
                     End
                 End If
+                ' A line of exactly five gets an empty type (field 5), drawn as an unknown type.
+                If _schema(scont).Length = 5 Then ReDim Preserve _schema(scont)(5)
                 scont = scont + 1
                 ' The array always stays one slot longer than the rows filled, and the default
                 ' takes that slot.
@@ -329,18 +331,21 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' This re-reads the .ire file from disk and rewrites one line. The stored line loses its last
-    ''' character and gets delim appended. When field 6 is empty, the line becomes delim alone.
+    ''' This re-reads the .ire file from disk and rewrites the line that schema row schline was read
+    ''' from; comment, section and blank lines make the two numbers differ. The stored line loses
+    ''' its last character, the delimiter, and gets delim appended. When field 6 is empty and the
+    ''' line is not the 8-field form that ends in the "|" delimiter, delim is appended to it whole.
     ''' </summary>
     Private Sub Ire_DLIST_update(ByVal schline As Integer, ByVal delim As String)
-        Dim dval As String = ""
-        If _schema(schline)(6) <> "" Then
-            dval = Lines(schline).Remove(Lines(schline).Length - 1, 1)
+        Dim fileline As Integer = Array.IndexOf(Lines, String.Join("|", _schema(schline)))
+        Dim dval As String = Lines(fileline)
+        If _schema(schline)(6) <> "" Or _schema(schline).Length = 8 Then
+            dval = Lines(fileline).Remove(Lines(fileline).Length - 1, 1)
         End If
         dval = dval & delim
         Dim tmpline() As String
         tmpline = File.ReadAllLines(_irefile)
-        tmpline(schline) = dval
+        tmpline(fileline) = dval
         File.WriteAllLines(_irefile, tmpline)
     End Sub
 
@@ -360,7 +365,8 @@ Partial Public Class Form1
             If _SchemaLineMatch <> _schema.Length - 1 Then
                 If _schema(_SchemaLineMatch)(5) = "DLIST" Then 'ELEMENT SPECIFIC ADJUST
                     Dim tmpst As String
-                    If _schema(_SchemaLineMatch).Length = 8 Then
+                    ' An empty field 6 is read as "|" too, as the "||" that ends an 8-field line is.
+                    If _schema(_SchemaLineMatch).Length = 8 Or _schema(_SchemaLineMatch)(6) = "" Then
                         adjunct = "|"
                     Else
                         adjunct = _schema(_SchemaLineMatch)(6)

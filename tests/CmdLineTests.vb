@@ -19,11 +19,12 @@ Public Class CmdLineTests
 
     <Fact, Trait("Job", "11")>
     Sub WriteSwitchSavesWithoutAskingThenCloses()
-        Dim dir As String = Folder("a.ini", Ini)
+        Dim dir As String = Folder("a.ini", Ini, "a.ire", Settings & vbLf & "Home|Home|LOCK||EDIT|DLIST|;" & vbLf)
         Dim f As Form1 = Open(Path.Combine(dir, "a.ini"), "_cmdCPWB", True, "_inifileout", Path.Combine(dir, "out.ini"))
         Cell(f, 1, 1).Text = "Bob"
+        Cell(f, 3, 1).Text = ""
         Press(f, "_ButtSave")
-        Assert.Contains("Name=Bob", File.ReadAllLines(Path.Combine(dir, "out.ini")))
+        Assert.Equal({"[Main]", "Name=Bob", "[Paths]", "Home=", "Log=/tmp/x.log"}, File.ReadAllLines(Path.Combine(dir, "out.ini")))
         Assert.True(f.IsDisposed)
     End Sub
 
@@ -43,6 +44,16 @@ Public Class CmdLineTests
         Dim copy As String = Directory.GetFiles(Path.Combine(dir, "backupini")).Single()
         Assert.Matches("a\(\d\d-\d\d-\d{4}_\d\d-\d\d-\d\d\)\.ini$", copy)
         Assert.Equal(Ini, File.ReadAllText(copy))
+        ' -b last, with no value, backs up too: the program is started with that command line.
+        File.Delete(copy)
+        Dim app As Process = Process.Start(New ProcessStartInfo("mono", """" & GetType(Form1).Assembly.Location & """ """ & Path.Combine(dir, "a.ini") & """ -b") With
+            {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        For i As Integer = 1 To 300
+            If app.HasExited OrElse Directory.GetFiles(Path.Combine(dir, "backupini")).Length > 0 Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        If Not app.HasExited Then app.Kill()
+        Assert.Single(Directory.GetFiles(Path.Combine(dir, "backupini")))
     End Sub
 
     <Fact, Trait("Job", "10")>

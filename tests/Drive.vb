@@ -4,6 +4,8 @@
 ''' </summary>
 Friend Module Drive
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+    ''' <summary>A schema's settings line (row 0).</summary>
+    Friend Const Settings As String = "Types|Key|Value|Navy|White|||Gray|White||LightGray|Black|LightGray|Black|Honeydew|DarkGreen||||||||||||||||About"
 
     ''' <summary>Writes name/text pairs into a new temporary folder and returns the folder.</summary>
     Function Folder(ParamArray files() As String) As String

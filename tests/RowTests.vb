@@ -1,8 +1,9 @@
 Public Class RowTests
     Private Const Ini As String = "[Main]" & vbLf & "A=1" & vbLf & "B=2" & vbLf & "C=3" & vbLf
 
-    Private Function OpenRows() As Form1
+    Private Function OpenRows(ParamArray schema() As String) As Form1
         Dim dir As String = Folder("r.ini", Ini)
+        If schema.Length > 0 Then File.WriteAllText(Path.Combine(dir, "r.ire"), Settings & vbLf & String.Join(vbLf, schema) & vbLf)
         Return Open(Path.Combine(dir, "r.ini"), "_inifileout", Path.Combine(dir, "out.ini"))
     End Function
 
@@ -34,11 +35,13 @@ Public Class RowTests
 
     <Fact, Trait("Job", "5")>
     Sub InsertAddsAsManyLinesAsRowsUpToTheMarkedOne()
-        Dim f As Form1 = OpenRows()
+        ' A is shown as Alpha with its key locked; the value edited in the selected row is kept.
+        Dim f As Form1 = OpenRows("A|A|LOCK|Alpha|EDIT|TEXT")
+        Cell(f, 1, 1).Text = "11"
         RowClick(f, 1, MouseButtons.Left)
         RowClick(f, 3, MouseButtons.Right)
         Click(f, "Insert_Row")
-        Assert.Equal({"[Main]=", "A=1", "{Inserted Line}={Inserted Line}", "{Inserted Line}={Inserted Line}", "B=2", "C=3"}, Rows(f))
+        Assert.Equal({"[Main]=", "A=11", "{Inserted Line}={Inserted Line}", "{Inserted Line}={Inserted Line}", "B=2", "C=3"}, Rows(f))
         Assert.Equal(-1, GetF(f, "_SelRow"))
     End Sub
 
@@ -54,26 +57,31 @@ Public Class RowTests
 
     <Fact, Trait("Job", "5")>
     Sub CopyPutsTheMarkedRowsAboveTheSelectedOne()
-        Dim f As Form1 = OpenRows()
+        ' The selected row B has its key locked; edited values are copied and kept all the same.
+        Dim f As Form1 = OpenRows("B|B|LOCK|Bee|EDIT|TEXT")
         Cell(f, 1, 1).Text = "11"
+        Cell(f, 2, 1).Text = "22"
         RowClick(f, 3, MouseButtons.Right)
         RowClick(f, 1, MouseButtons.Right)
         RowClick(f, 2, MouseButtons.Left)
         Click(f, "Copy_Rows")
-        Assert.Equal({"[Main]=", "A=11", "C=3", "A=11", "B=2", "C=3"}, Rows(f))
+        Assert.Equal({"[Main]=", "A=11", "C=3", "A=11", "B=22", "C=3"}, Rows(f))
     End Sub
 
     <Fact, Trait("Job", "5")>
     Sub MoveSwapsTheSelectedRowWithItsNeighbourAndFollowsIt()
+        ' An edit in a row that does not move is kept as well.
         Dim f As Form1 = OpenRows()
+        Cell(f, 3, 1).Text = "30"
         RowClick(f, 1, MouseButtons.Left)
         Click(f, "Move_Row_Down")
-        Assert.Equal({"[Main]=", "B=2", "A=1", "C=3"}, Rows(f))
+        Assert.Equal({"[Main]=", "B=2", "A=1", "C=30"}, Rows(f))
         Assert.Equal(2, GetF(f, "_SelRow"))
         Click(f, "Move_Row_Down")
         Click(f, "Move_Row_Up")
+        Cell(f, 3, 1).Text = "33"
         Click(f, "Move_Row_Up")
-        Assert.Equal({"[Main]=", "A=1", "B=2", "C=3"}, Rows(f))
+        Assert.Equal({"[Main]=", "A=1", "B=2", "C=33"}, Rows(f))
         Assert.Equal(Color.Blue, CType(GetF(f, "_gb"), Button())(1).BackColor)
     End Sub
 

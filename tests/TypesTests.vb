@@ -1,6 +1,4 @@
 Public Class TypesTests
-    Private Const Settings As String = "Types|Key|Value|Navy|White|||Gray|White||LightGray|Black|LightGray|Black|Honeydew|DarkGreen||||||||||||||||About"
-
     ''' <summary>Opens the ini lines with a schema of the given lines beside them; saves go to out.ini.</summary>
     Private Function OpenTyped(ini As String, ParamArray schema() As String) As Form1
         Dim dir As String = Folder("t.ini", ini, "t.ire", Settings & vbLf & String.Join(vbLf, schema) & vbLf)
@@ -36,6 +34,10 @@ Public Class TypesTests
         ratio.Text = "0.05"
         Fire(ratio, "OnLostFocus")
         Assert.StartsWith("You entered a value which is lower than minimum", Info(f))
+        ' Zero is held to the minimum like any other number.
+        port.Text = "0"
+        Fire(port, "OnLostFocus")
+        Assert.Equal(Color.Red, port.BackColor)
     End Sub
 
     <Fact, Trait("Job", "3")>
@@ -141,17 +143,25 @@ Public Class TypesTests
 
     <Fact, Trait("Job", "3"), Trait("Job", "6")>
     Sub DelimitedListAndRichTextSplitOnLoadAndJoinOnSave()
-        Dim f As Form1 = OpenTyped("[D]" & vbLf & "Fruit=apple,pear" & vbLf & "Notes=one~two" & vbLf,
-                                   "Fruit|Fruit|LOCK||EDIT|DLIST|,", "Notes|Notes|LOCK||EDIT|RTEXT|~")
+        Dim ire As String() = {"; lists", "Fruit|Fruit|LOCK||EDIT|DLIST|,", "Notes|Notes|LOCK||EDIT|RTEXT|~", "Veg|Veg|LOCK||EDIT|DLIST|", "Herb|Herb|LOCK||EDIT|DLIST|,"}
+        Dim f As Form1 = OpenTyped("[D]" & vbLf & "Fruit=apple,pear" & vbLf & "Notes=one~two" & vbLf & "Veg=kale|leek" & vbLf & "Herb=mint" & vbLf, ire)
         Assert.Equal({",apple", "pear"}, CType(Cell(f, 1, 1), TextBox).Lines)
         Assert.Equal({"one", "two"}, CType(Cell(f, 2, 1), RichTextBox).Lines)
+        ' An empty delimiter field reads as "|".
+        Assert.Equal({"|kale", "leek"}, CType(Cell(f, 3, 1), TextBox).Lines)
         Cell(f, 1, 1).Text &= vbCrLf & "plum"
-        Assert.Equal({"[D]", "Fruit=apple,pear,plum", "Notes=one~two"}, Saved(f))
+        Cell(f, 4, 1).Text = ""
+        Assert.Equal({"[D]", "Fruit=apple,pear,plum", "Notes=one~two", "Veg=kale|leek", "Herb="}, Saved(f))
+        ' Each delimiter goes back to its own line of the .ire, past the comment; an emptied list has none.
+        ire(3) &= "|"
+        Assert.Equal(ire, File.ReadAllLines(CStr(GetF(f, "_irefile"))).Skip(1))
     End Sub
 
     <Fact, Trait("Job", "3")>
     Sub UnknownTypeGetsAPlainBurlyWoodBox()
-        Dim f As Form1 = OpenTyped("[U]" & vbLf & "X=1" & vbLf, "X|X|LOCK||EDIT|WHATEVER")
+        Dim f As Form1 = OpenTyped("[U]" & vbLf & "X=1" & vbLf & "Y=2" & vbLf, "X|X|LOCK||EDIT|WHATEVER", "Y|Y|LOCK||EDIT")
         Assert.Equal(Color.BurlyWood, Cell(f, 1, 1).BackColor)
+        ' So is a line that has no type field.
+        Assert.Equal(Color.BurlyWood, Cell(f, 2, 1).BackColor)
     End Sub
 End Class
