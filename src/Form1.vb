@@ -340,7 +340,7 @@ Partial Public Class Form1
         Dim fileline As Integer = Array.IndexOf(Lines, String.Join("|", _schema(schline)))
         Dim dval As String = Lines(fileline)
         If _schema(schline)(6) <> "" Or _schema(schline).Length = 8 Then
-            dval = Lines(fileline).Remove(Lines(fileline).Length - 1, 1)
+            dval = dval.Remove(dval.Length - 1, 1)
         End If
         dval = dval & delim
         Dim tmpline() As String
