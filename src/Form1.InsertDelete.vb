@@ -15,7 +15,7 @@ Partial Public Class Form1
             Exit Sub
         ElseIf _SelCopyList.Min < _SelRow Then
             MsgBox("The first 'Insert to' orange select is set above the first left-click (blue) select. Moving there. Please check.")
-            _gb(_SelCopyList.Min).Focus()
+            _RowButtons(_SelCopyList.Min).Focus()
             Cursor = Cursors.Arrow
             Exit Sub
         End If
@@ -201,7 +201,7 @@ Partial Public Class Form1
         Cursor = Cursors.Arrow
 
         ' This has to run before _SelCopyList.Clear, because Min on an empty list throws.
-        _gb(_SelCopyList.Min).Focus() 'focus on the first row below the last added blank row
+        _RowButtons(_SelCopyList.Min).Focus() 'focus on the first row below the last added blank row
 
         ' Setting -1 forces a fresh blue selection before the next insert. Row 0 is a valid row,
         ' so 0 cannot mean "none".
@@ -399,7 +399,7 @@ Partial Public Class Form1
         Draw_Table()
 
         ' This must run before _SelCopyList.Clear, because Max on an empty list throws.
-        _gb(Math.Min(_SelCopyList.Max, _gb.Length - 1)).Focus() 'focus on the last line
+        _RowButtons(Math.Min(_SelCopyList.Max, _RowButtons.Length - 1)).Focus() 'focus on the last line
 
         _SelRow = -1 'reset from last time to bypass the above warning due to Lower than reference
         _SelCopyList.Clear()

@@ -571,10 +571,10 @@ Partial Public Class Form1
         Me.Cursor = Cursors.Arrow
 
         'Select the newly lowered row.
-        _gb(SelRowVal + 1).BackColor = Color.Blue
+        _RowButtons(SelRowVal + 1).BackColor = Color.Blue
         ' After Draw_Table this indexes the moved row at its new position; _SelRow then follows it
         ' so a repeated click keeps moving the same row.
-        _gb(SelRowVal + 1).Focus()
+        _RowButtons(SelRowVal + 1).Focus()
 
         'Update selcted row but one.
         _SelRow = SelRowVal + 1
@@ -770,9 +770,9 @@ Partial Public Class Form1
         Me.Cursor = Cursors.Arrow
 
         'Select the newly raised row.
-        _gb(SelRowVal - 1).BackColor = Color.Blue
+        _RowButtons(SelRowVal - 1).BackColor = Color.Blue
         ' The selection marker and _SelRow follow the row to its new, lower index.
-        _gb(SelRowVal - 1).Focus()
+        _RowButtons(SelRowVal - 1).Focus()
         'Update selcted row but one.
         _SelRow = SelRowVal - 1
 

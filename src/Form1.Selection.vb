@@ -46,10 +46,10 @@ Partial Public Class Form1
         ' Marks and focuses the target, then returns the previously found button to the unselected
         ' colour.
         If _CntKeyJump.SelectedItem Is Nothing = False Then
-            _gb(CInt(_CntKeyJump.SelectedValue)).BackColor = Color.Green
-            _gb(CInt(_CntKeyJump.SelectedValue)).Focus()
-            Panel1.ScrollControlIntoView(_gb(CInt(_CntKeyJump.SelectedValue)))
-            _gb(_LastFindSecKey).BackColor = _SelNone
+            _RowButtons(CInt(_CntKeyJump.SelectedValue)).BackColor = Color.Green
+            _RowButtons(CInt(_CntKeyJump.SelectedValue)).Focus()
+            Panel1.ScrollControlIntoView(_RowButtons(CInt(_CntKeyJump.SelectedValue)))
+            _RowButtons(_LastFindSecKey).BackColor = _SelNone
             _LastFindSecKey = CInt(_CntKeyJump.SelectedValue)
         End If
     End Sub
@@ -58,14 +58,14 @@ Partial Public Class Form1
         ' Jump to the selected section anchor
         If _CntSecJump.SelectedItem Is Nothing = False Then
             Try
-                _gb(CInt(_CntSecJump.SelectedValue)).BackColor = Color.Green
+                _RowButtons(CInt(_CntSecJump.SelectedValue)).BackColor = Color.Green
             Catch ex As System.InvalidCastException ' if encounters other selectable text.
                 Exit Sub
             End Try
 
-            _gb(CInt(_CntSecJump.SelectedValue)).Focus()
-            Panel1.ScrollControlIntoView(_gb(CInt(_CntSecJump.SelectedValue)))
-            _gb(_LastFindSecKey).BackColor = _SelNone
+            _RowButtons(CInt(_CntSecJump.SelectedValue)).Focus()
+            Panel1.ScrollControlIntoView(_RowButtons(CInt(_CntSecJump.SelectedValue)))
+            _RowButtons(_LastFindSecKey).BackColor = _SelNone
             _LastFindSecKey = CInt(_CntSecJump.SelectedValue)
 
         End If
@@ -82,7 +82,7 @@ Partial Public Class Form1
         ' button[1] = right mouse: copy selection
 
         Dim tmpint As Integer
-        ' The row button's Tag holds its row index, which is also its position in _gb.
+        ' The row button's Tag holds its row index, which is also its position in _RowButtons.
         tmpint = CInt(sender.tag)
 
         If e.Button = MouseButtons.Left Then
@@ -92,7 +92,7 @@ Partial Public Class Form1
                 ' _SelRow is -1 when no row is green; clearing the old one keeps at most one green
                 ' row.
                 If _SelRow <> -1 Then
-                    _gb(_SelRow).backcolor = _SelNone
+                    _RowButtons(_SelRow).backcolor = _SelNone
                 End If
 
                 _SelRow = CInt(tmpint)
@@ -105,7 +105,7 @@ Partial Public Class Form1
                 ' Change purple to grey
             ElseIf sender.backcolor = _SelCopyColor Then
                 If _SelRow <> -1 Then
-                    _gb(_SelRow).backcolor = _SelNone
+                    _RowButtons(_SelRow).backcolor = _SelNone
                 End If
 
                 _SelRow = CInt(tmpint)
@@ -256,10 +256,10 @@ Partial Public Class Form1
             sender.BackColor = Color.Empty
             sender.forecolor = Color.Empty
         Else
-            a.ReadOnly = True
-            a.Cursor = Cursors.No
-            a.BackColor = Color.FromName(_schema(0)(12))
-            a.ForeColor = Color.FromName(_schema(0)(13))
+            _Textbox.ReadOnly = True
+            _Textbox.Cursor = Cursors.No
+            _Textbox.BackColor = Color.FromName(_schema(0)(12))
+            _Textbox.ForeColor = Color.FromName(_schema(0)(13))
         End If
 
 
@@ -271,7 +271,7 @@ Partial Public Class Form1
         ' I/P: tag = row, colum, schema index, warning (use split to retrieve)
         Dim _Info() As String = Split(sender.Tag, ",")
         MsgBox("Row Clicked and Value:" & _Info(2))
-        MsgBox("Row Clicked and Value:" & _Info(2) & (g(CInt(_Info(2))).Tag))
+        MsgBox("Row Clicked and Value:" & _Info(2) & (_Combos(CInt(_Info(2))).Tag))
 
     End Sub
 

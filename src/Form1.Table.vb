@@ -91,15 +91,15 @@ Partial Public Class Form1
             ' 3 * 21 = 163.
             x = tableBase.X - 20
             y = tableBase.Y + (i * (cellsize(1).Height + 1))
-            ReDim Preserve _gb(i)
-            _gb(i) = New Button
-            _gb(i).Size = selbuttonsize
-            _gb(i).Location = New Point(x, y)
+            ReDim Preserve _RowButtons(i)
+            _RowButtons(i) = New Button
+            _RowButtons(i).Size = selbuttonsize
+            _RowButtons(i).Location = New Point(x, y)
             ' Tag holds the ini row index.
-            _gb(i).Tag = i
-            _gb(i).BackColor = _SelNone
-            Panel1.Controls.Add(_gb(i))
-            AddHandler _gb(i).MouseDown, AddressOf RowCopySelect
+            _RowButtons(i).Tag = i
+            _RowButtons(i).BackColor = _SelNone
+            Panel1.Controls.Add(_RowButtons(i))
+            AddHandler _RowButtons(i).MouseDown, AddressOf RowCopySelect
             Form2.ProgBar.Value = i
         Next
 
@@ -108,15 +108,15 @@ Partial Public Class Form1
         Dim hdr As Integer
 
         For hdr = 0 To 1
-            a = New TextBox
+            _Textbox = New TextBox
 
             If _cmd1LineMode = True Then
                 x = tableBase.X + (hdr * (cellsize(1).Width + 1))
                 ' The header always sits 20 pixels above the first row.
                 y = tableBase.Y - 20 + (0 * (cellsize(1).Height + 1))
                 Dim w = New Size(cellsize(1).Width + cellsize(2).Width, cellsize(1).Height)
-                a.Size = w
-                a.Text = _schema(0)(hdr + 1)
+                _Textbox.Size = w
+                _Textbox.Text = _schema(0)(hdr + 1)
                 ' Leaving before the location and Add steps means the second header box is never
                 ' placed, because the first already spans both columns.
                 If hdr = 1 Then Exit For
@@ -124,17 +124,17 @@ Partial Public Class Form1
             Else
                 x = tableBase.X + (hdr * (cellsize(1).Width + 1))
                 y = tableBase.Y - 20 + (0 * (cellsize(1).Height + 1))
-                a.Size = cellsize(hdr + 1)
-                a.Text = _schema(0)(hdr + 1)
+                _Textbox.Size = cellsize(hdr + 1)
+                _Textbox.Text = _schema(0)(hdr + 1)
             End If
 
-            a.Location = New Point(x, y)
-            a.BackColor = Color.FromName(_schema(0)(7))
-            a.ForeColor = Color.FromName(_schema(0)(8))
-            a.Font = New Font(a.Font, FontStyle.Bold)
-            a.ReadOnly = True
+            _Textbox.Location = New Point(x, y)
+            _Textbox.BackColor = Color.FromName(_schema(0)(7))
+            _Textbox.ForeColor = Color.FromName(_schema(0)(8))
+            _Textbox.Font = New Font(_Textbox.Font, FontStyle.Bold)
+            _Textbox.ReadOnly = True
 
-            Panel1.Controls.Add(a)
+            Panel1.Controls.Add(_Textbox)
 
         Next
 
@@ -169,7 +169,7 @@ Partial Public Class Form1
 
                     x = tableBase.X + (col * (cellsize(1).Width + 1))
                     y = tableBase.Y + (row * (cellsize(1).Height + 1))
-                    a = New TextBox
+                    _Textbox = New TextBox
 
 
                     ' Strings.Left returns "" for an empty string, so blank lines fall into this
@@ -177,68 +177,68 @@ Partial Public Class Form1
                     ' span both columns.
                     If Strings.Left(_ini(row)(col), 1) = "[" Or Strings.Left(_ini(row)(col), 1) = ";" Or Strings.Left(_ini(row)(col), 1) = "#" Or Strings.Left(_ini(row)(col), 1) = "" Then
                         Dim w = New Size(cellsize(1).Width + cellsize(2).Width, cellsize(1).Height)
-                        a.Size = w
-                        a.BackColor = Color.LightGray
+                        _Textbox.Size = w
+                        _Textbox.BackColor = Color.LightGray
                     Else
                         If _cmd1LineMode = True Then
                             Dim w = New Size(cellsize(1).Width + cellsize(2).Width, cellsize(1).Height)
-                            a.Size = w
+                            _Textbox.Size = w
                         Else
-                            a.Size = cellsize(1)
+                            _Textbox.Size = cellsize(1)
                         End If
                     End If
-                    a.Location = New Point(x, y)
+                    _Textbox.Location = New Point(x, y)
 
                     ' Field 3 overrides the key text shown. The section and comment blocks below
                     ' run afterwards and put back the ini text and colours for those rows, so they
                     ' must stay after this step.
                     If _schema(_SchemaLineMatch)(3) <> "" Then
-                        a.Text = _schema(_SchemaLineMatch)(3)
+                        _Textbox.Text = _schema(_SchemaLineMatch)(3)
                     Else
-                        a.Text = _ini(row)(col)
+                        _Textbox.Text = _ini(row)(col)
                     End If
 
                     ' Field 2 decides whether the key is editable, and field 4 does the same for
                     ' the value column. Read-only keys take colours 10 and 11 from the settings
                     ' line.
                     If _schema(_SchemaLineMatch)(2) = "EDIT" Then
-                        a.ReadOnly = False
+                        _Textbox.ReadOnly = False
 
                     Else
-                        a.ReadOnly = True
-                        a.Cursor = Cursors.No
-                        a.BackColor = Color.FromName(_schema(0)(10))
-                        a.ForeColor = Color.FromName(_schema(0)(11))
+                        _Textbox.ReadOnly = True
+                        _Textbox.Cursor = Cursors.No
+                        _Textbox.BackColor = Color.FromName(_schema(0)(10))
+                        _Textbox.ForeColor = Color.FromName(_schema(0)(11))
                     End If
 
                     If Strings.Left(_ini(row)(col), 1) = "[" Then
-                        a.BackColor = Color.FromName(_schema(0)(3))
-                        a.ForeColor = Color.FromName(_schema(0)(4))
-                        a.Font = New Font(a.Font, FontStyle.Bold)
+                        _Textbox.BackColor = Color.FromName(_schema(0)(3))
+                        _Textbox.ForeColor = Color.FromName(_schema(0)(4))
+                        _Textbox.Font = New Font(_Textbox.Font, FontStyle.Bold)
                         ' Section rows are read-only unless _SecEdit is set, even when field 2
                         ' says EDIT.
-                        If _SecEdit = False Then a.ReadOnly = True
-                        a.Text = _ini(row)(col)
+                        If _SecEdit = False Then _Textbox.ReadOnly = True
+                        _Textbox.Text = _ini(row)(col)
                     End If
 
                     ' Only ";" comments get the comment colours and italics. "#" lines keep the
                     ' grey full-width style set above.
                     If Strings.Left(_ini(row)(col), 1) = ";" And col = 0 Then
-                        a.BackColor = Color.FromName(_schema(0)(14))
-                        a.ForeColor = Color.FromName(_schema(0)(15))
-                        a.Font = New Font(a.Font, FontStyle.Italic)
-                        a.Text = _ini(row)(col)
+                        _Textbox.BackColor = Color.FromName(_schema(0)(14))
+                        _Textbox.ForeColor = Color.FromName(_schema(0)(15))
+                        _Textbox.Font = New Font(_Textbox.Font, FontStyle.Italic)
+                        _Textbox.Text = _ini(row)(col)
                     End If
 
                     ' Every cell carries the same comma-separated Tag: "Cell", column, ini row,
                     ' matched schema line, e.g. "Cell,1,12,5".
-                    a.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                    _Textbox.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
 
                     ' Name holds the ini row number as text.
-                    a.Name = row
+                    _Textbox.Name = row
 
-                    AddHandler a.MouseHover, AddressOf Mouse_hover
-                    Panel1.Controls.Add(a)
+                    AddHandler _Textbox.MouseHover, AddressOf Mouse_hover
+                    Panel1.Controls.Add(_Textbox)
 
                 ElseIf col = 1 Then ' Draw column 2 (special case)
 
@@ -251,38 +251,38 @@ Partial Public Class Form1
 
                     '-------------TEXT----
                     If _schema(_SchemaLineMatch)(5) = "TEXT" Then
-                        a = New TextBox
-                        a.Size = cellsize(2)
+                        _Textbox = New TextBox
+                        _Textbox.Size = cellsize(2)
 
-                        a.Location = New Point(x, y)
+                        _Textbox.Location = New Point(x, y)
 
                         ' A row split into only a key has Length 1, so col 1 is out of range and
                         ' no value control is drawn. "[Main]" or a bare key yields an empty value
                         ' column.
                         If col < _ini(row).Length Then 'ini is short (missing results set if the case)
-                            a = New TextBox
+                            _Textbox = New TextBox
 
-                            a.Size = cellsize(2)
+                            _Textbox.Size = cellsize(2)
 
-                            a.Location = New Point(x, y)
+                            _Textbox.Location = New Point(x, y)
 
                             If _schema(_SchemaLineMatch)(4) = "EDIT" Then
-                                a.ReadOnly = False
+                                _Textbox.ReadOnly = False
 
                             Else
-                                a.ReadOnly = True
-                                a.Cursor = Cursors.No
-                                a.BackColor = Color.FromName(_schema(0)(12))
-                                a.ForeColor = Color.FromName(_schema(0)(13))
+                                _Textbox.ReadOnly = True
+                                _Textbox.Cursor = Cursors.No
+                                _Textbox.BackColor = Color.FromName(_schema(0)(12))
+                                _Textbox.ForeColor = Color.FromName(_schema(0)(13))
                             End If
                             If col = 2 Then
-                                a.Text = _SchemaLineMatch
+                                _Textbox.Text = _SchemaLineMatch
                             End If
-                            a.Text = _ini(row)(col)
-                            a.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            _Textbox.Text = _ini(row)(col)
+                            _Textbox.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
 
-                            AddHandler a.MouseHover, AddressOf Mouse_hover
-                            Panel1.Controls.Add(a)
+                            AddHandler _Textbox.MouseHover, AddressOf Mouse_hover
+                            Panel1.Controls.Add(_Textbox)
                         End If
 
                         '------------NUM----
@@ -291,45 +291,45 @@ Partial Public Class Form1
                     ElseIf _schema(_SchemaLineMatch)(5) = "NUM" Then
                         ' Rows ascend, so ReDim Preserve only grows h and keeps earlier cells.
                         ' Slots for rows of other types stay Nothing.
-                        ReDim Preserve h(row)
-                        h(row) = New TextBox
-                        h(row).Size = cellsize(2)
+                        ReDim Preserve _NumBoxes(row)
+                        _NumBoxes(row) = New TextBox
+                        _NumBoxes(row).Size = cellsize(2)
 
-                        h(row).Location = New Point(x, y)
+                        _NumBoxes(row).Location = New Point(x, y)
 
                         If col < _ini(row).Length Then 'ini is short (missing results set if the case)
-                            h(row) = New TextBox
+                            _NumBoxes(row) = New TextBox
 
-                            h(row).Size = cellsize(2)
+                            _NumBoxes(row).Size = cellsize(2)
 
-                            h(row).Location = New Point(x, y)
+                            _NumBoxes(row).Location = New Point(x, y)
 
                             If _schema(_SchemaLineMatch)(4) = "EDIT" Then
-                                h(row).ReadOnly = False
+                                _NumBoxes(row).ReadOnly = False
 
                             Else
-                                h(row).ReadOnly = True
-                                h(row).Cursor = Cursors.No
-                                h(row).BackColor = Color.FromName(_schema(0)(12))
-                                h(row).ForeColor = Color.FromName(_schema(0)(13))
+                                _NumBoxes(row).ReadOnly = True
+                                _NumBoxes(row).Cursor = Cursors.No
+                                _NumBoxes(row).BackColor = Color.FromName(_schema(0)(12))
+                                _NumBoxes(row).ForeColor = Color.FromName(_schema(0)(13))
                             End If
                             If col = 2 Then
-                                h(row).Text = _SchemaLineMatch
+                                _NumBoxes(row).Text = _SchemaLineMatch
                             End If
-                            h(row).Text = _ini(row)(col)
-                            h(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            _NumBoxes(row).Text = _ini(row)(col)
+                            _NumBoxes(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
 
                             If (_schema(_SchemaLineMatch)(7) = "CHECK") Then
-                                AddHandler h(row).LostFocus, AddressOf NumTest 'numeric validation if required
-                                AddHandler h(row).Click, AddressOf NumTest 'numeric validation if required
+                                AddHandler _NumBoxes(row).LostFocus, AddressOf NumTest 'numeric validation if required
+                                AddHandler _NumBoxes(row).Click, AddressOf NumTest 'numeric validation if required
                             End If
 
-                            AddHandler h(row).MouseHover, AddressOf Mouse_hover
+                            AddHandler _NumBoxes(row).MouseHover, AddressOf Mouse_hover
                             ' NumTest also runs on HandleCreated whatever field 7 says, so every
                             ' NUM cell is checked once when its window is created. The LostFocus
                             ' and Click checks are added only for "CHECK".
-                            AddHandler h(row).HandleCreated, AddressOf NumTest
-                            Panel1.Controls.Add(h(row))
+                            AddHandler _NumBoxes(row).HandleCreated, AddressOf NumTest
+                            Panel1.Controls.Add(_NumBoxes(row))
                         End If
 
 
@@ -338,74 +338,74 @@ Partial Public Class Form1
 
 
                     ElseIf _schema(_SchemaLineMatch)(5) = "LIST" Then
-                        ReDim Preserve b(row)
-                        b(row) = New ComboBox
-                        b(row).Size = cellsize(2)
+                        ReDim Preserve _ListCombos(row)
+                        _ListCombos(row) = New ComboBox
+                        _ListCombos(row).Size = cellsize(2)
 
-                        b(row).Location = New Point(x, y)
+                        _ListCombos(row).Location = New Point(x, y)
                         If col < _ini(row).Length Then 'ini is short (missing results set if the case)
                             ' Field 8 holds the "#"-separated choices, and field 7 "Y" sorts them.
-                            b(row).Items.AddRange(_schema(_SchemaLineMatch)(8).Split("#"))
+                            _ListCombos(row).Items.AddRange(_schema(_SchemaLineMatch)(8).Split("#"))
 
                             If _schema(_SchemaLineMatch)(4) = "EDIT" Then
-                                b(row).Enabled = True
+                                _ListCombos(row).Enabled = True
                             Else
-                                b(row).Enabled = False
-                                b(row).Cursor = Cursors.No
-                                b(row).BackColor = Color.FromName(_schema(0)(12))
-                                b(row).ForeColor = Color.FromName(_schema(0)(13))
+                                _ListCombos(row).Enabled = False
+                                _ListCombos(row).Cursor = Cursors.No
+                                _ListCombos(row).BackColor = Color.FromName(_schema(0)(12))
+                                _ListCombos(row).ForeColor = Color.FromName(_schema(0)(13))
                             End If
 
                             If _schema(_SchemaLineMatch)(7) = "Y" Then
-                                b(row).Sorted = True
+                                _ListCombos(row).Sorted = True
 
                             Else
-                                b(row).Sorted = False
+                                _ListCombos(row).Sorted = False
                             End If
 
                             ' Field 6 "2" restricts input to the list, and SelectedItem then only
                             ' takes an ini value that is one of the items. Any other field 6 value
                             ' allows typing, and the ini text is inserted as the typed text.
                             If _schema(_SchemaLineMatch)(6) = "2" Then 'Drop-down
-                                b(row).DropDownStyle = ComboBoxStyle.DropDownList
-                                b(row).SelectedItem = _ini(row)(col)
+                                _ListCombos(row).DropDownStyle = ComboBoxStyle.DropDownList
+                                _ListCombos(row).SelectedItem = _ini(row)(col)
                             Else 'type and Drop-down
-                                b(row).DropDownStyle = ComboBoxStyle.DropDown
-                                b(row).SelectedText = _ini(row)(col)
-                                b(row).AutoCompleteMode = AutoCompleteMode.SuggestAppend
-                                b(row).AutoCompleteSource = AutoCompleteSource.ListItems
+                                _ListCombos(row).DropDownStyle = ComboBoxStyle.DropDown
+                                _ListCombos(row).SelectedText = _ini(row)(col)
+                                _ListCombos(row).AutoCompleteMode = AutoCompleteMode.SuggestAppend
+                                _ListCombos(row).AutoCompleteSource = AutoCompleteSource.ListItems
                             End If
 
-                            AddHandler b(row).MouseHover, AddressOf Mouse_hover
-                            b(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
-                            Panel1.Controls.Add(b(row))
+                            AddHandler _ListCombos(row).MouseHover, AddressOf Mouse_hover
+                            _ListCombos(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            Panel1.Controls.Add(_ListCombos(row))
                         End If
 
                         '--------------BOOL------
                     ElseIf _schema(_SchemaLineMatch)(5) = "BOOL" Then
                         'Drop-down box
                         If _schema(_SchemaLineMatch)(6) = "DDOWN" Then
-                            ReDim b(row)
-                            b(row) = New ComboBox
-                            b(row).Size = cellsize(2)
-                            b(row).Location = New Point(x, y)
+                            ReDim _ListCombos(row)
+                            _ListCombos(row) = New ComboBox
+                            _ListCombos(row).Size = cellsize(2)
+                            _ListCombos(row).Location = New Point(x, y)
 
                             If col < _ini(row).Length Then 'ini is short (missing results set if the case)
                                 ' Field 7 holds "#"-separated options. Items 0 and 1 are the two
                                 ' values, and item 2 is the fallback shown when the ini value is
                                 ' not among them. Example: "true#false#unset" with ini value "yes"
                                 ' shows "unset".
-                                b(row).Items.AddRange(_schema(_SchemaLineMatch)(7).Split("#"))
-                                If Not (b(row).Items.Contains(_ini(row)(col))) Then
+                                _ListCombos(row).Items.AddRange(_schema(_SchemaLineMatch)(7).Split("#"))
+                                If Not (_ListCombos(row).Items.Contains(_ini(row)(col))) Then
                                     Try
-                                        b(row).Text = b(row).Items(2)
+                                        _ListCombos(row).Text = _ListCombos(row).Items(2)
                                     Catch
                                         MsgBox("The IRE associated with this ini has too few options for the boolean. Edit the line to ensure at least 3. Line: " & row)
 
                                     End Try
 
                                 Else
-                                    b(row).SelectedItem = _ini(row)(col)
+                                    _ListCombos(row).SelectedItem = _ini(row)(col)
                                 End If
 
                                 ' Item 2 is removed only after the fallback has been read from it,
@@ -413,7 +413,7 @@ Partial Public Class Form1
                                 ' three options both Items(2) and RemoveAt(2) throw, and each
                                 ' reports the row.
                                 Try
-                                    b(row).Items.RemoveAt(2)
+                                    _ListCombos(row).Items.RemoveAt(2)
                                 Catch
 
                                     MsgBox("The IRE associated with this ini has too few options for the boolean. Edit the line to ensure at least 3. Line: " & row)
@@ -421,104 +421,104 @@ Partial Public Class Form1
                                 End Try
 
                                 If _schema(_SchemaLineMatch)(4) = "EDIT" Then
-                                    b(row).Enabled = True
+                                    _ListCombos(row).Enabled = True
                                 Else
-                                    b(row).Enabled = False
-                                    b(row).Cursor = Cursors.No
+                                    _ListCombos(row).Enabled = False
+                                    _ListCombos(row).Cursor = Cursors.No
                                 End If
                                 ' DropDownList limits the choice to the two values left in the
                                 ' list.
-                                b(row).DropDownStyle = ComboBoxStyle.DropDownList
-                                AddHandler b(row).MouseHover, AddressOf Mouse_hover
-                                b(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
-                                Panel1.Controls.Add(b(row))
+                                _ListCombos(row).DropDownStyle = ComboBoxStyle.DropDownList
+                                AddHandler _ListCombos(row).MouseHover, AddressOf Mouse_hover
+                                _ListCombos(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                                Panel1.Controls.Add(_ListCombos(row))
                             End If
 
                             '--------CHECK----
                         Else
-                            _i = New CheckBox ' checkbox
-                            _i.Size = cellsize(2)
-                            _i.Location = New Point(x, y)
-                            _i.Text = _ini(row)(col)
+                            _CheckBox = New CheckBox ' checkbox
+                            _CheckBox.Size = cellsize(2)
+                            _CheckBox.Location = New Point(x, y)
+                            _CheckBox.Text = _ini(row)(col)
                             ' Field 7 holds "#"-separated values. A match on the first checks the
                             ' box, a match on the second clears it, and anything else is
                             ' indeterminate. When the ini value differs from the first, the split
                             ' needs at least two parts for check(1) to exist.
                             Dim check = _schema(_SchemaLineMatch)(7).Split("#")
-                            If _i.Text = check(0) Then
-                                _i.CheckState = CheckState.Checked
-                            ElseIf _i.Text = check(1) Then
-                                _i.CheckState = CheckState.Unchecked
+                            If _CheckBox.Text = check(0) Then
+                                _CheckBox.CheckState = CheckState.Checked
+                            ElseIf _CheckBox.Text = check(1) Then
+                                _CheckBox.CheckState = CheckState.Unchecked
                             Else
-                                _i.CheckState = CheckState.Indeterminate
+                                _CheckBox.CheckState = CheckState.Indeterminate
                             End If
 
-                            _i.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
-                            Panel1.Controls.Add(_i)
-                            AddHandler _i.MouseHover, AddressOf Mouse_hover
-                            AddHandler _i.Click, AddressOf Checkbox_Click
+                            _CheckBox.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            Panel1.Controls.Add(_CheckBox)
+                            AddHandler _CheckBox.MouseHover, AddressOf Mouse_hover
+                            AddHandler _CheckBox.Click, AddressOf Checkbox_Click
 
 
                         End If
 
                         ' --------------FILE----------
                     ElseIf _schema(_SchemaLineMatch)(5) = "FILE" Then
-                        a = New TextBox
-                        a.Size = cellsize(2)
-                        a.Location = New Point(x, y)
+                        _Textbox = New TextBox
+                        _Textbox.Size = cellsize(2)
+                        _Textbox.Location = New Point(x, y)
 
                         If col < _ini(row).Length Then
-                            a.Text = (_ini(row)(col))
+                            _Textbox.Text = (_ini(row)(col))
                             If _schema(_SchemaLineMatch)(4) = "EDIT" Then
-                                a.Enabled = True
+                                _Textbox.Enabled = True
                             Else
-                                a.Enabled = False
+                                _Textbox.Enabled = False
                             End If
                             ' With field 6 "DIAG" the box is read-only, so the path changes only
                             ' through the double-click dialog or the right-click clear.
                             If (_schema(_SchemaLineMatch)(6) = "DIAG") Then 'Diag type file selector with free text
 
-                                a.ReadOnly = True
-                                a.Cursor = Cursors.Hand
-                                TTDynamic.SetToolTip(a, "Double Click to choose file. Right Click to clear file...")
+                                _Textbox.ReadOnly = True
+                                _Textbox.Cursor = Cursors.Hand
+                                TTDynamic.SetToolTip(_Textbox, "Double Click to choose file. Right Click to clear file...")
 
                                 If (_schema(_SchemaLineMatch)(7) = "PIC") Then 'pic preview
 
-                                    AddHandler a.TextChanged, AddressOf PicSwap
-                                    AddHandler a.Click, AddressOf PicSwap
-                                    AddHandler a.LostFocus, AddressOf PicSwapClear
-                                    a.ForeColor = Color.LightGray
-                                    a.TextAlign = HorizontalAlignment.Center
+                                    AddHandler _Textbox.TextChanged, AddressOf PicSwap
+                                    AddHandler _Textbox.Click, AddressOf PicSwap
+                                    AddHandler _Textbox.LostFocus, AddressOf PicSwapClear
+                                    _Textbox.ForeColor = Color.LightGray
+                                    _Textbox.TextAlign = HorizontalAlignment.Center
                                 Else
                                     If (_schema(_SchemaLineMatch)(8) = "CHECK") Then 'file check
-                                        AddHandler a.Click, AddressOf FileSwap
-                                        AddHandler a.TextChanged, AddressOf FileSwap
-                                        a.ForeColor = Color.LightGray
-                                        a.TextAlign = HorizontalAlignment.Center
+                                        AddHandler _Textbox.Click, AddressOf FileSwap
+                                        AddHandler _Textbox.TextChanged, AddressOf FileSwap
+                                        _Textbox.ForeColor = Color.LightGray
+                                        _Textbox.TextAlign = HorizontalAlignment.Center
                                     Else
-                                        a.ForeColor = Color.LightGray
-                                        a.TextAlign = HorizontalAlignment.Center
-                                        AddHandler a.Click, AddressOf FileSwap
-                                        AddHandler a.TextChanged, AddressOf FileSwap
+                                        _Textbox.ForeColor = Color.LightGray
+                                        _Textbox.TextAlign = HorizontalAlignment.Center
+                                        AddHandler _Textbox.Click, AddressOf FileSwap
+                                        AddHandler _Textbox.TextChanged, AddressOf FileSwap
                                     End If
                                 End If
 
-                                AddHandler a.DoubleClick, AddressOf File_Click
-                                AddHandler a.MouseDown, AddressOf FileDiag_RClick 'handles right-click event for diag boxes
+                                AddHandler _Textbox.DoubleClick, AddressOf File_Click
+                                AddHandler _Textbox.MouseDown, AddressOf FileDiag_RClick 'handles right-click event for diag boxes
                             Else
-                                a.ReadOnly = False
+                                _Textbox.ReadOnly = False
                                 If (_schema(_SchemaLineMatch)(7) = "PIC") Then 'pic preview
-                                    AddHandler a.TextChanged, AddressOf PicSwap
-                                    AddHandler a.Click, AddressOf PicSwap
-                                    AddHandler a.LostFocus, AddressOf PicSwapClear
-                                    TTDynamic.SetToolTip(a, "Enter free text. Click to see picture details...")
+                                    AddHandler _Textbox.TextChanged, AddressOf PicSwap
+                                    AddHandler _Textbox.Click, AddressOf PicSwap
+                                    AddHandler _Textbox.LostFocus, AddressOf PicSwapClear
+                                    TTDynamic.SetToolTip(_Textbox, "Enter free text. Click to see picture details...")
                                 Else
-                                    TTDynamic.SetToolTip(a, "Enter free text. Click to see file details...")
+                                    TTDynamic.SetToolTip(_Textbox, "Enter free text. Click to see file details...")
                                     If (_schema(_SchemaLineMatch)(8) = "CHECK") Then 'file check
-                                        AddHandler a.Click, AddressOf FileSwap
-                                        AddHandler a.TextChanged, AddressOf FileSwap
+                                        AddHandler _Textbox.Click, AddressOf FileSwap
+                                        AddHandler _Textbox.TextChanged, AddressOf FileSwap
                                     Else
-                                        AddHandler a.Click, AddressOf FileSwap
+                                        AddHandler _Textbox.Click, AddressOf FileSwap
                                     End If
                                 End If
 
@@ -526,100 +526,99 @@ Partial Public Class Form1
                             End If
 
 
-                            a.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            _Textbox.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
 
-                            AddHandler a.MouseHover, AddressOf Mouse_hover
+                            AddHandler _Textbox.MouseHover, AddressOf Mouse_hover
                             ' FileSwap runs once when the window handle is created, and PicSwap too
                             ' for a PIC cell. The TextChanged hooks were added after the ini text
                             ' was set, so loading the value alone does not raise them.
-                            AddHandler a.HandleCreated, AddressOf FileSwap
-                            If _schema(_SchemaLineMatch)(7) = "PIC" Then AddHandler a.HandleCreated, AddressOf PicSwap
-                            Panel1.Controls.Add(a)
+                            AddHandler _Textbox.HandleCreated, AddressOf FileSwap
+                            If _schema(_SchemaLineMatch)(7) = "PIC" Then AddHandler _Textbox.HandleCreated, AddressOf PicSwap
+                            Panel1.Controls.Add(_Textbox)
                         End If
 
 
                         ' --------------FOLDER----------
                     ElseIf _schema(_SchemaLineMatch)(5) = "FOLDER" Then
-                        a = New TextBox
-                        a.Size = cellsize(2)
-                        a.Location = New Point(x, y)
+                        _Textbox = New TextBox
+                        _Textbox.Size = cellsize(2)
+                        _Textbox.Location = New Point(x, y)
 
                         If col < _ini(row).Length Then
-                            a.Text = (_ini(row)(col))
+                            _Textbox.Text = (_ini(row)(col))
 
                             If _schema(_SchemaLineMatch)(4) = "EDIT" Then
-                                a.Enabled = True
-                                a.ReadOnly = False
+                                _Textbox.Enabled = True
+                                _Textbox.ReadOnly = False
                             Else
                                 ' A disabled box receives no clicks, so a non-EDIT folder cell
                                 ' cannot open the picker.
-                                a.Enabled = False
+                                _Textbox.Enabled = False
                             End If
 
                             If (_schema(_SchemaLineMatch)(6) = "DIAG") Then
 
-                                TTDynamic.SetToolTip(a, "Double Click to choose file. Right Click to clear file...")
-                                a.ReadOnly = False 'ini tag vs. gui tag
-                                a.Cursor = Cursors.Hand
-                                a.ForeColor = Color.LightGray
-                                a.TextAlign = HorizontalAlignment.Center
-                                AddHandler a.MouseClick, AddressOf FolderSwap
-                                AddHandler a.DoubleClick, AddressOf Folder_Click
-                                AddHandler a.MouseDown, AddressOf FileDiag_RClick
+                                TTDynamic.SetToolTip(_Textbox, "Double Click to choose file. Right Click to clear file...")
+                                _Textbox.ReadOnly = False 'ini tag vs. gui tag
+                                _Textbox.Cursor = Cursors.Hand
+                                _Textbox.ForeColor = Color.LightGray
+                                _Textbox.TextAlign = HorizontalAlignment.Center
+                                AddHandler _Textbox.MouseClick, AddressOf FolderSwap
+                                AddHandler _Textbox.DoubleClick, AddressOf Folder_Click
+                                AddHandler _Textbox.MouseDown, AddressOf FileDiag_RClick
                             Else
-                                a.ReadOnly = False
-                                AddHandler a.MouseClick, AddressOf FolderSwap
-                                AddHandler a.LostFocus, AddressOf FolderSwap
+                                _Textbox.ReadOnly = False
+                                AddHandler _Textbox.MouseClick, AddressOf FolderSwap
+                                AddHandler _Textbox.LostFocus, AddressOf FolderSwap
                             End If
 
-                            a.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
-                            AddHandler a.MouseHover, AddressOf Mouse_hover
-                            AddHandler a.Enter, AddressOf Folder_store
-                            AddHandler a.HandleCreated, AddressOf FolderSwap
-                            Panel1.Controls.Add(a)
+                            _Textbox.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            AddHandler _Textbox.MouseHover, AddressOf Mouse_hover
+                            AddHandler _Textbox.Enter, AddressOf Folder_store
+                            AddHandler _Textbox.HandleCreated, AddressOf FolderSwap
+                            Panel1.Controls.Add(_Textbox)
                         End If
 
                         ' --------------SYSCOL----------
                     ElseIf _schema(_SchemaLineMatch)(5) = "SYSCOL" Then
-                        ReDim Preserve g(row)
-                        _Combos = g
-                        g(row) = New ComboBox
-                        g(row).Size = cellsize(2)
+                        ReDim Preserve _Combos(row)
+                        _Combos(row) = New ComboBox
+                        _Combos(row).Size = cellsize(2)
 
 
-                        g(row).Location = New Point(x, y)
+                        _Combos(row).Location = New Point(x, y)
                         If col < _ini(row).Length Then
                             ' Field 6 lists the colour names, separated by ";".
-                            g(row).Items.AddRange(_schema(_SchemaLineMatch)(6).Split(";"))
+                            _Combos(row).Items.AddRange(_schema(_SchemaLineMatch)(6).Split(";"))
 
                             If _schema(_SchemaLineMatch)(4) = "EDIT" Then
-                                g(row).Enabled = True
+                                _Combos(row).Enabled = True
 
                             Else
-                                g(row).Enabled = False
-                                g(row).Cursor = Cursors.No
-                                g(row).BackColor = Color.FromName(_schema(0)(12))
-                                g(row).ForeColor = Color.FromName(_schema(0)(13))
+                                _Combos(row).Enabled = False
+                                _Combos(row).Cursor = Cursors.No
+                                _Combos(row).BackColor = Color.FromName(_schema(0)(12))
+                                _Combos(row).ForeColor = Color.FromName(_schema(0)(13))
                             End If
 
-                            g(row).ForeColor = Color.FromName(_schema(0)(13))
-                            g(row).Sorted = True
-                            g(row).DropDownStyle = ComboBoxStyle.DropDown
+                            _Combos(row).ForeColor = Color.FromName(_schema(0)(13))
+                            _Combos(row).Sorted = True
+                            _Combos(row).DropDownStyle = ComboBoxStyle.DropDown
 
-                            g(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            _Combos(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
                             Color_Populate(row, _ini(row)(col))
-                            g(row).Text = _ini(row)(col)
-                            AddHandler g(row).MouseHover, AddressOf Mouse_hover
+                            _Combos(row).Text = _ini(row)(col)
+                            AddHandler _Combos(row).MouseHover, AddressOf Mouse_hover
                             ' The handlers are attached after the initial text is set, so loading
                             ' the ini value does not raise Color_swatch, Color_store or
                             ' Color_Change_Check.
-                            AddHandler g(row).SelectedValueChanged, AddressOf Color_swatch
-                            AddHandler g(row).Enter, AddressOf Color_store
-                            AddHandler g(row).LostFocus, AddressOf Color_Change_Check
+                            AddHandler _Combos(row).SelectedValueChanged, AddressOf Color_swatch
+                            AddHandler _Combos(row).Enter, AddressOf Color_store
+                            AddHandler _Combos(row).LostFocus, AddressOf Color_Change_Check
 
-                            g(row).AutoCompleteMode = AutoCompleteMode.SuggestAppend
-                            g(row).AutoCompleteSource = AutoCompleteSource.ListItems
-                            Panel1.Controls.Add(g(row))
+                            _Combos(row).AutoCompleteMode = AutoCompleteMode.SuggestAppend
+                            _Combos(row).AutoCompleteSource = AutoCompleteSource.ListItems
+                            Panel1.Controls.Add(_Combos(row))
                         End If
 
 
@@ -665,44 +664,44 @@ Partial Public Class Form1
 
                         '--------------DATEP------
                     ElseIf _schema(_SchemaLineMatch)(5) = "DATEP" Then
-                        f = New DateTimePicker
-                        f.Size = cellsize(2)
-                        f.location = New Point(x, y)
+                        _DatePicker = New DateTimePicker
+                        _DatePicker.Size = cellsize(2)
+                        _DatePicker.location = New Point(x, y)
 
                         If col < _ini(row).Length Then 'ini is short (missing results set if the case)
 
                             If _schema(_SchemaLineMatch)(4) = "EDIT" Then
-                                f.Enabled = True
+                                _DatePicker.Enabled = True
 
                             Else
-                                f.Enabled = False
+                                _DatePicker.Enabled = False
                             End If
                             ' Field 6 "CHECK" sets Checked. Field 7 picks the format, and "CUSTOM"
                             ' takes its pattern from field 8. Any other field 7 value keeps the
                             ' default format.
                             If _schema(_SchemaLineMatch)(6) = "CHECK" Then
-                                f.Checked = True
+                                _DatePicker.Checked = True
                             Else
-                                f.Checked = False
+                                _DatePicker.Checked = False
                             End If
 
                             If _schema(_SchemaLineMatch)(7) = "SHORT" Then
-                                f.Format = DateTimePickerFormat.Short
+                                _DatePicker.Format = DateTimePickerFormat.Short
                             ElseIf _schema(_SchemaLineMatch)(7) = "LONG" Then
-                                f.Format = DateTimePickerFormat.Long
+                                _DatePicker.Format = DateTimePickerFormat.Long
                             ElseIf _schema(_SchemaLineMatch)(7) = "TIME" Then
-                                f.Format = DateTimePickerFormat.Time
+                                _DatePicker.Format = DateTimePickerFormat.Time
                             ElseIf _schema(_SchemaLineMatch)(7) = "CUSTOM" Then
-                                f.Format = DateTimePickerFormat.Custom
-                                f.CustomFormat = _schema(_SchemaLineMatch)(8)
+                                _DatePicker.Format = DateTimePickerFormat.Custom
+                                _DatePicker.CustomFormat = _schema(_SchemaLineMatch)(8)
                             End If
                             ' The text is parsed in the format chosen above.
-                            f.Text = _ini(row)(col)
+                            _DatePicker.Text = _ini(row)(col)
 
 
-                            f.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
-                            AddHandler f.MouseHover, AddressOf Mouse_hover
-                            Panel1.Controls.Add(f)
+                            _DatePicker.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            AddHandler _DatePicker.MouseHover, AddressOf Mouse_hover
+                            Panel1.Controls.Add(_DatePicker)
                         End If
 
                         '--------------DLIST------
@@ -779,16 +778,16 @@ Partial Public Class Form1
                         ' Any type not handled above gets a plain editable box in BurlyWood, so an
                         ' unrecognised schema type stands out.
                         If col < _ini(row).Length Then 'ini is short (missing results set if the case)
-                            a = New TextBox
-                            a.Size = cellsize(2)
+                            _Textbox = New TextBox
+                            _Textbox.Size = cellsize(2)
 
-                            a.Location = New Point(x, y)
-                            a.Enabled = True
-                            a.BackColor = Color.BurlyWood 'unknown this should be reported to the user
-                            a.Text = _ini(row)(col)
-                            a.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
-                            AddHandler a.MouseHover, AddressOf Mouse_hover
-                            Panel1.Controls.Add(a)
+                            _Textbox.Location = New Point(x, y)
+                            _Textbox.Enabled = True
+                            _Textbox.BackColor = Color.BurlyWood 'unknown this should be reported to the user
+                            _Textbox.Text = _ini(row)(col)
+                            _Textbox.Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch
+                            AddHandler _Textbox.MouseHover, AddressOf Mouse_hover
+                            Panel1.Controls.Add(_Textbox)
                         End If
                     End If
 

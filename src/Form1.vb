@@ -20,22 +20,15 @@ Partial Public Class Form1
     Private _irtfile As String
     Private _irsfile As String
 
-    Private a As TextBox 'DEBUG TEXTBOX
-    Private b() As ComboBox 'ComboBOXES
-    Private c As Button 'Connection Button
-    Private d As Label 'LABEL
-    Private e As Color 'Form caption color
-    Private f As DateTimePicker 'one time copy use, date picker
-
-    Private g() As ComboBox 'RTEXT SIZES
-    Private h() As TextBox ' FONT SELECT
-    Private _fc() As TextBox ' FONT COLOR DISPLAY
+    Private _ListCombos() As ComboBox ' LIST and BOOL drop-downs
+    Private _NumBoxes() As TextBox ' NUM boxes
+    Private _fc() As TextBox ' FREECOL boxes
     Private _fccol() As Color
     Private _fcDiag As ColorDialog
-    Public _gb() As Button ' DATE CHOOSERS
-    Public _etb() As TextBox
+    Public _RowButtons() As Button ' row select buttons
+    Public _etb() As TextBox ' DLIST boxes
     Public _rtb() As RichTextBox ' RICHTEXT
-    Private _i As CheckBox 'INFO LIGHT CHECKBOX    
+    Private _CheckBox As CheckBox ' BOOL check box
 
     Private x As Integer
     Private y As Integer

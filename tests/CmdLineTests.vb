@@ -6,7 +6,7 @@ Public Class CmdLineTests
         Dim dir As String = Folder("a.ini", Ini)
         Dim f As Form1 = Open(Path.Combine(dir, "a.ini"), "_cmdSecJump", "Paths")
         Assert.Equal(2, CType(GetF(f, "_CntSecJump"), ComboBox).SelectedValue)
-        Assert.Equal(Color.Green, CType(GetF(f, "_gb"), Button())(2).BackColor)
+        Assert.Equal(Color.Green, CType(GetF(f, "_RowButtons"), Button())(2).BackColor)
     End Sub
 
     <Fact, Trait("Job", "9")>

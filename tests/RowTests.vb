@@ -9,7 +9,7 @@ Public Class RowTests
 
     ''' <summary>Clicks a row's button: left selects it, right marks it.</summary>
     Private Sub RowClick(f As Form1, row As Integer, button As MouseButtons)
-        Fire(CType(GetF(f, "_gb"), Button())(row), "OnMouseDown", New MouseEventArgs(button, 1, 0, 0, 0))
+        Fire(CType(GetF(f, "_RowButtons"), Button())(row), "OnMouseDown", New MouseEventArgs(button, 1, 0, 0, 0))
     End Sub
 
     Private Function Rows(f As Form1) As String()
@@ -19,7 +19,7 @@ Public Class RowTests
     <Fact, Trait("Job", "5")>
     Sub LeftClickSelectsOneRowAndRightClickMarksRows()
         Dim f As Form1 = OpenRows()
-        Dim gb As Button() = GetF(f, "_gb")
+        Dim gb As Button() = GetF(f, "_RowButtons")
         RowClick(f, 1, MouseButtons.Left)
         RowClick(f, 2, MouseButtons.Left)
         Assert.Equal({Color.LightGray, Color.Blue}, {gb(1).BackColor, gb(2).BackColor})
@@ -82,7 +82,7 @@ Public Class RowTests
         Cell(f, 3, 1).Text = "33"
         Click(f, "Move_Row_Up")
         Assert.Equal({"[Main]=", "A=1", "B=2", "C=33"}, Rows(f))
-        Assert.Equal(Color.Blue, CType(GetF(f, "_gb"), Button())(1).BackColor)
+        Assert.Equal(Color.Blue, CType(GetF(f, "_RowButtons"), Button())(1).BackColor)
     End Sub
 
     <Fact, Trait("Job", "5")>
@@ -104,7 +104,7 @@ Public Class NavigateTests
         Dim f As Form1 = Open(Path.Combine(dir, "n.ini"))
         Assert.Equal({"[Main] (1)", "[Paths] (3)"}, CType(GetF(f, "_SecList"), Dictionary(Of String, Integer)).Keys)
         Assert.Equal({"[Main] (1)", "    Name (2)", "[Paths] (3)", "    Home (4)"}, CType(GetF(f, "_KeyList"), Dictionary(Of String, Integer)).Keys)
-        Dim gb As Button() = GetF(f, "_gb")
+        Dim gb As Button() = GetF(f, "_RowButtons")
         CType(GetF(f, "_CntKeyJump"), ComboBox).SelectedIndex = 3
         Assert.Equal(Color.Green, gb(4).BackColor)
         CType(GetF(f, "_CntSecJump"), ComboBox).SelectedIndex = 1
