@@ -173,39 +173,31 @@ Partial Public Class Form1
         Console.WriteLine("")
         Console.WriteLine(">> SUB FREECOL Change - change text and text to that of new background + set contasting text color. ")
 
-        Dim Col As Object = Split(sender.Tag, ",")
+        Dim TagDetails As String() = Split(sender.Tag, ",")
         Dim colType As String
         Dim mask As String
         Dim format As String
-        Dim a As Object
-        Dim r As Object
-        Dim g As Object
-        Dim b As Object
+        Dim schemaLine As Integer
 
-        '                                   colourtype    mask    format
-        'sender tag = controltype, popletter,posrow,posfield, ire value, freetext
-        Select Case Col(0)
+        ' The tag is "Cell", column, ini row and schema line; that line holds the colour type in
+        ' field 6, the format in field 7 and the mask in field 8.
+        Select Case TagDetails(0)
             Case "Cell"
                 Console.WriteLine("=========================")
                 Console.WriteLine("Text: " & sender.Text)
                 Console.WriteLine("Tag: " & sender.Tag)
                 Console.WriteLine("Type: " & sender.GetType().ToString())
                 Console.WriteLine("----------------------")
-                'Access NOINSERT schema to get the rest
-                r = Integer.Parse(Col(1))
-                ' Only "Cell" tags are parsed. Element 3 selects the schema row for the colour
-                ' type, mask and format.
-                a = Integer.Parse(Col(2))
-                b = Integer.Parse(Col(3))
+                schemaLine = Integer.Parse(TagDetails(3))
         End Select
-        colType = _schema(b)(6)
-        mask = _schema(b)(7)
-        format = _schema(b)(8)
+        colType = _schema(schemaLine)(6)
+        format = _schema(schemaLine)(7)
+        mask = _schema(schemaLine)(8)
 
         ' The foreground is taken from the current background, so the text stays readable against
         ' whatever colour is shown.
         sender.forecolor = GetContrastColor(sender.backcolor)
-        sender.Text = ConvertBGColorToText(sender.BackColor, colType, format, mask)
+        sender.Text = ConvertBGColorToText(sender.BackColor, colType, mask, format)
 
     End Sub
 
@@ -394,11 +386,10 @@ Partial Public Class Form1
 
     End Function
 
-    Public Function GetContrastColor(ctrl As System.Drawing.Color) As System.Drawing.Color
-        Dim d = ctrl
-        Dim red As Integer = d.R
-        Dim green As Integer = d.G
-        Dim blue As Integer = d.B
+    Public Function GetContrastColor(background As Color) As Color
+        Dim red As Integer = background.R
+        Dim green As Integer = background.G
+        Dim blue As Integer = background.B
         ' These are weighted luma terms summing to 1000, giving a result in the range 0-255.
         ' Yellow (255,255,0) gives 225, so black text. Red (255,0,0) gives 76, so white text.
         Dim brightness As Integer = ((red * 299) + (green * 587) + (blue * 114)) \ 1000

@@ -640,17 +640,16 @@ Partial Public Class Form1
 
 
                             _fc(row).Text = _ini(row)(col)
-                            ' Fields 6, 7 and 8 feed ConvertFreeColText, with field 8 passed
-                            ' before field 7.
-                            Dim carr = _schema(_SchemaLineMatch)(6)
-                            Dim iarr = _schema(_SchemaLineMatch)(7)
-                            Dim isep = _schema(_SchemaLineMatch)(8)
+                            ' Field 6 is the colour type, field 7 the format and field 8 the mask.
+                            Dim colType = _schema(_SchemaLineMatch)(6)
+                            Dim format = _schema(_SchemaLineMatch)(7)
+                            Dim mask = _schema(_SchemaLineMatch)(8)
 
                             ' _ini(row)(1) is the same value as the box text, since col is 1 here.
                             ' An empty value keeps the default background, and the foreground is
                             ' still contrasted against it.
                             If _ini(row)(1) <> "" Then
-                                _fc(row).BackColor = ConvertFreeColText(_fc(row).Text, carr, isep, iarr)
+                                _fc(row).BackColor = ConvertFreeColText(_fc(row).Text, colType, mask, format)
                             End If
                             _fc(row).ForeColor = GetContrastColor(_fc(row).BackColor)
                             _fc(row).Tag = "Cell," & col & "," & row & "," & _SchemaLineMatch

@@ -169,7 +169,7 @@ Partial Public Class Form1
         Else
             _schema = {_SchemaDefaultSetup.Split("|"c), _SchemaDefault.Split("|"c)}
         End If
-        Ini_Adjuasts()
+        Ini_Adjusts()
 
         Me.Icon = My.Resources.Pencilx64
         Panel1 = New Panel With {.Location = New Point(5, 5), .Size = New Size(650, 565), .AutoScroll = True}
@@ -343,7 +343,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub Ini_Adjuasts()
+    Private Sub Ini_Adjusts()
         Dim adjunct As String = "$"
         ' Starts at 1, so row 0 is never adjusted.
         For i As Integer = 1 To _ini.Length - 1
