@@ -89,7 +89,7 @@ Partial Public Class Form1
                     '--- Row.
                     row = Integer.Parse(TagDetails(2))
                     '--- Settings Number (index for _schema)
-                    Dim LoaT As Object = Integer.Parse(TagDetails(3))
+                    Dim SchemaLine As Integer = Integer.Parse(TagDetails(3))
 
                     '--- Is the row before target row? If so write to that row first before target line.
                     If row < s Then
@@ -98,7 +98,7 @@ Partial Public Class Form1
                         ' text.
                         If col = 0 Then
                             '--- Are we handling a LOCKED item in column 1?
-                            If Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
+                            If Not _schema(SchemaLine)(3) = "" And _schema(SchemaLine)(2) = "LOCK" Then
                                 '--- Write from ini file
                                 Temp_Array(row, col) = _ini(row)(col)
                             Else
@@ -114,7 +114,7 @@ Partial Public Class Form1
                     ElseIf row > s Then
                         If col = 0 Then
                             '--- Are we handling a LOCKED item in column 1?
-                            If Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
+                            If Not _schema(SchemaLine)(3) = "" And _schema(SchemaLine)(2) = "LOCK" Then
                                 ' Shift down by the number of copies to leave room for them above
                                 ' the target.
                                 Temp_Array(row + _SelCopyList.Count, col) = _ini(row)(col)
@@ -133,7 +133,7 @@ Partial Public Class Form1
                         ' writes below depend on that.
                         For Each cpy In _SelCopyList
                             Console.WriteLine("Processing copy line: " & cpy)
-                            If col = 0 And Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
+                            If col = 0 And Not _schema(SchemaLine)(3) = "" And _schema(SchemaLine)(2) = "LOCK" Then
                                 Console.WriteLine("Selected line has Friendly AND LOCK enabled on col 1...")
                                 Console.WriteLine("Writing from ini at row" & cpy & "to" & s)
                                 ' IndexOf returns the first match, so each copy gets its own slot
@@ -157,7 +157,7 @@ Partial Public Class Form1
 
                         '--- Handle the Selected Row we want to be written to. As in the other rows, only a
                         ' locked key is taken from _ini.
-                        If col = 0 And Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
+                        If col = 0 And Not _schema(SchemaLine)(3) = "" And _schema(SchemaLine)(2) = "LOCK" Then
                             ' IndexOf of the last entry plus 1 equals the copy count, so the
                             ' target row lands straight after the copies.
                             Temp_Array(row + _SelCopyList.IndexOf(cpy) + 1, col) = _ini(row)(col)
@@ -294,12 +294,12 @@ Partial Public Class Form1
                     Dim col As Integer = Integer.Parse(TagDetails(1))
                     '--- Row.
                     row = Integer.Parse(TagDetails(2))
-                    Dim LoaT As Object = Integer.Parse(TagDetails(3))
+                    Dim SchemaLine As Integer = Integer.Parse(TagDetails(3))
 
                     '--- Is this the first Column? It might have a friendly name.
                     If col = 0 Then
                         '--- Is this column 1 of an INISUBBED type? It should be a friendly name!!!
-                        If Not _schema(LoaT)(3) = "" And _schema(LoaT)(2) = "LOCK" Then
+                        If Not _schema(SchemaLine)(3) = "" And _schema(SchemaLine)(2) = "LOCK" Then
                             '--- Write from ini file so that this name doesn't get transferred to the ini...
                             Temp_Array(row, col) = _ini(row)(col)
                         Else
@@ -489,10 +489,10 @@ Partial Public Class Form1
         Dim TagDetails As String() = Split(sender.Tag, ",")
 
         '--- Get list of checkbox values from schema
-        Dim LoT As String = TagDetails(3) 'Gets the settings position number
+        Dim SchemaLine As Integer = TagDetails(3)
         ' Schema field 7 holds "#"-separated labels. Entry 0 is written when checked and entry 1
         ' when unchecked, so it needs at least two entries.
-        Dim cmbList As List(Of String) = New List(Of String)(_schema(LoT)(7).Split("#")) 'Get the string from the schema line for the combo data, split into a list
+        Dim cmbList As List(Of String) = New List(Of String)(_schema(SchemaLine)(7).Split("#")) 'Get the string from the schema line for the combo data, split into a list
 
         Console.WriteLine("")
         Console.WriteLine("Recieving value:" & sender.Text)

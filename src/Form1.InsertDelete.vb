@@ -59,21 +59,21 @@ Partial Public Class Form1
 
             If Line.Tag <> Nothing Then
 
-                ' Cell tags read "Cell,col,row,schemaCol", where row is the _ini index the table
+                ' Cell tags read "Cell,col,row,schema line", where row is the _ini index the table
                 ' was drawn from. Integer.Parse throws on a malformed field.
                 CALdata = Split(Line.Tag, ",")
                 If CALdata(0) = "Cell" Then
 
                     col = Integer.Parse(CALdata(1))
                     ini_row = Integer.Parse(CALdata(2))
-                    Dim Schema_Col As Object = Integer.Parse(CALdata(3))
+                    Dim SchemaLine As Integer = Integer.Parse(CALdata(3))
 
 
                     If ini_row < FirstScanIncrement Then
                         If col = 0 Then
                             ' When the schema entry is marked LOCK and its column 3 is non-empty,
                             ' the key is taken from _ini and the box text is ignored.
-                            If _schema(Schema_Col)(3) <> "" And _schema(Schema_Col)(2) = "LOCK" Then
+                            If _schema(SchemaLine)(3) <> "" And _schema(SchemaLine)(2) = "LOCK" Then
                                 temp_ini(ini_row, col) = _ini(ini_row)(col)
                             Else
                                 temp_ini(ini_row, col) = Line.Text
@@ -86,7 +86,7 @@ Partial Public Class Form1
                         End If
                     ElseIf ini_row > FirstScanIncrement Then
                         If col = 0 Then
-                            If _schema(Schema_Col)(3) <> "" And _schema(Schema_Col)(2) = "LOCK" Then
+                            If _schema(SchemaLine)(3) <> "" And _schema(SchemaLine)(2) = "LOCK" Then
                                 temp_ini(ini_row + InsertCount, col) = _ini(ini_row)(col)
                             Else
                                 temp_ini(ini_row + InsertCount, col) = Line.Text
@@ -102,7 +102,7 @@ Partial Public Class Form1
                         Console.WriteLine("IS Selected row. Insert original then add x number of blanks" & ini_row)
                         'here insert orig
                         ' As in the other rows, only a locked key is taken from _ini.
-                        If col = 0 And _schema(Schema_Col)(3) <> "" And _schema(Schema_Col)(2) = "LOCK" Then
+                        If col = 0 And _schema(SchemaLine)(3) <> "" And _schema(SchemaLine)(2) = "LOCK" Then
                             temp_ini(ini_row, col) = _ini(ini_row)(col)
                         Else
                             temp_ini(ini_row, col) = Line.Text
@@ -273,7 +273,7 @@ Partial Public Class Form1
 
                     col = Integer.Parse(CALdata(1))
                     ini_row = Integer.Parse(CALdata(2))
-                    Dim Schema_Col As Object = Integer.Parse(CALdata(3))
+                    Dim SchemaLine As Integer = Integer.Parse(CALdata(3))
 
                     ' Find returns 0 when nothing matches, which is also a valid row. That is why
                     ' the skip test below uses FindIndex and -1.
@@ -290,7 +290,7 @@ Partial Public Class Form1
                     ' deleted rows above it.
                     If _SelCopyList.FindIndex(Function(row) row = ini_row) = -1 Then
                         If col = 0 Then
-                            If _schema(Schema_Col)(3) <> "" And _schema(Schema_Col)(2) = "LOCK" Then
+                            If _schema(SchemaLine)(3) <> "" And _schema(SchemaLine)(2) = "LOCK" Then
                                 temp_ini(count, col) = _ini(ini_row)(col)
                             Else
                                 temp_ini(count, col) = Line.Text
@@ -431,7 +431,6 @@ Partial Public Class Form1
         Dim CALdata As Object
         Dim col As Integer
         Dim row As Integer
-        Dim Schema_Col As Integer
 
         For Each CA In Panel1.Controls
             If CA.Tag <> Nothing Then
@@ -440,7 +439,6 @@ Partial Public Class Form1
                 If CALdata(0) = "Cell" Then
                     col = Integer.Parse(CALdata(1))
                     row = Integer.Parse(CALdata(2))
-                    Schema_Col = Integer.Parse(CALdata(3))
 
                     ' Every control is scanned, and the last match wins. If no cell matches,
                     ' Get_Ctrl_Ret keeps its previous value.
