@@ -168,8 +168,8 @@ Partial Public Class Form1
     ''' yet.
     ''' </summary>
     Private Function Dir_exists(ByVal [fullpath] As String) As Boolean
-        Dim filename As String = IO.Path.GetDirectoryName(fullpath)
-        If My.Computer.FileSystem.DirectoryExists([filename]) Then
+        Dim folder As String = IO.Path.GetDirectoryName(fullpath)
+        If My.Computer.FileSystem.DirectoryExists(folder) Then
             Return True
         End If
 

@@ -498,12 +498,12 @@ Partial Public Class Form1
         Console.WriteLine("Recieving value:" & sender.Text)
         Console.WriteLine("List item:" & cmbList(sender.checkstate))
         Console.WriteLine("Check: " & sender.checkstate)
-        If sender.checkstate = 0 Then
+        If sender.checkstate = CheckState.Unchecked Then
             sender.checkstate = CheckState.Unchecked
             sender.Text = cmbList(1)
         Else
             ' Any state other than unchecked, including indeterminate, is forced to checked.
-            sender.checkstate = 1
+            sender.checkstate = CheckState.Checked
             sender.Text = cmbList(0)
         End If
     End Sub
@@ -514,9 +514,8 @@ Partial Public Class Form1
     End Sub
     Private Sub Mouse_hover(sender As System.Object, e As System.EventArgs)
         Dim TagDetails As String() = sender.tag.Split(",")
-        Dim Converted_TagDetails As List(Of String) = TagDetails.ToList()
         ' The fourth tag field selects the schema row, and field 1 of that row is its help text.
-        helptext.Text = _schema(Converted_TagDetails(3))(1)
+        helptext.Text = _schema(TagDetails(3))(1)
     End Sub
 
     Private Sub FileDiag_RClick(sender As Object, e As System.Windows.Forms.MouseEventArgs)

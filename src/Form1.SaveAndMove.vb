@@ -571,7 +571,7 @@ Partial Public Class Form1
         Me.Cursor = Cursors.Arrow
 
         'Select the newly lowered row.
-        _RowButtons(SelRowVal + 1).BackColor = Color.Blue
+        _RowButtons(SelRowVal + 1).BackColor = _SelColor
         ' After Draw_Table this indexes the moved row at its new position; _SelRow then follows it
         ' so a repeated click keeps moving the same row.
         _RowButtons(SelRowVal + 1).Focus()
@@ -770,7 +770,7 @@ Partial Public Class Form1
         Me.Cursor = Cursors.Arrow
 
         'Select the newly raised row.
-        _RowButtons(SelRowVal - 1).BackColor = Color.Blue
+        _RowButtons(SelRowVal - 1).BackColor = _SelColor
         ' The selection marker and _SelRow follow the row to its new, lower index.
         _RowButtons(SelRowVal - 1).Focus()
         'Update selcted row but one.

@@ -95,7 +95,7 @@ Partial Public Class Form1
                     _RowButtons(_SelRow).backcolor = _SelNone
                 End If
 
-                _SelRow = CInt(tmpint)
+                _SelRow = tmpint
                 sender.backcolor = _SelColor
 
                 ' Change green to grey
@@ -108,7 +108,7 @@ Partial Public Class Form1
                     _RowButtons(_SelRow).backcolor = _SelNone
                 End If
 
-                _SelRow = CInt(tmpint)
+                _SelRow = tmpint
                 sender.backcolor = _SelColor
                 _SelCopyList.Remove(tmpint)
             Else
@@ -153,15 +153,13 @@ Partial Public Class Form1
     Private Sub NumTest(sender As Object, e As EventArgs)
         Console.WriteLine(">>Integer test start. Cell:" & sender.tag)
         Console.WriteLine("Recieved:" & sender.text)
-        Dim mytest As Object
         ' Split the tag to determine row, schema index, etc.
         Dim _Info() As String = Split(sender.Tag, ",")
         ' NaN until a number is parsed, so that zero is checked like any other value.
         Dim tmpnum As Double = Double.NaN
-        mytest = IsNumeric(sender.text)
 
         ' If we a non-numeric character, highlight, error message and exit.
-        If mytest = False Then
+        If Not IsNumeric(sender.text) Then
             Console.WriteLine("Field is not numeric. Highlight, prompt and return")
             sender.BackColor = Color.Red
             sender.forecolor = Color.White

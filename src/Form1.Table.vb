@@ -59,7 +59,7 @@ Partial Public Class Form1
         logo.Location = New Point(5, 5)
         ' The logo fills the space above the header row. Example: tableBase.Y of 100 and a row
         ' height of 20 give 100 - 10 - 20 = 70.
-        logo.Size = New Size(cellsize(1).Width, Val(tableBase.Y - 10 - cellsize(1).Height))
+        logo.Size = New Size(cellsize(1).Width, tableBase.Y - 10 - cellsize(1).Height)
         logo.BorderStyle = BorderStyle.None
         logo.BackgroundImageLayout = ImageLayout.Stretch
         ' An empty field 19 counts as Nothing here too and uses the built-in logo. Otherwise the
@@ -68,8 +68,6 @@ Partial Public Class Form1
 
             logo.BackgroundImage = My.Resources.logo
         Else
-            Dim strExeFilePath As String
-            strExeFilePath = System.IO.Path.GetDirectoryName((System.Reflection.Assembly.GetExecutingAssembly.CodeBase))
 
             logo.BackgroundImage = Image.FromFile(_schema(0)(19))
         End If

@@ -405,14 +405,13 @@ Partial Public Class Form1
         Form2.ProgBar.Minimum = 0
         Form2.ProgBar.Maximum = _ini.Length - 1
         Form2.Refresh()
-        ' Cells are tagged "Cell,limit,row,width". Only column 0 cells (limit 0) that are not
+        ' Cells are tagged "Cell,column,row,schema line". Only column 0 cells (limit 0) that are not
         ' comments are listed.
         For Each ctrl As Object In Panel1.Controls
             m = Split(ctrl.Tag, ",")
             If m(0) = "Cell" And ctrl.text <> "" Then
                 limit = Integer.Parse(m(1))
                 rowindex = Integer.Parse(m(2))
-                Dim cellwidth = Integer.Parse(m(3))
                 If limit = 0 And Strings.Left(ctrl.text, 1) <> ";" And limit = 0 And Strings.Left(ctrl.text, 1) <> "#" Then
                     If limit = 0 And Strings.Left(ctrl.text, 1) <> "[" Then
                         Console.WriteLine("row,text: " & rowindex & " , " & ctrl.text)
